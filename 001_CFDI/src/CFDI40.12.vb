@@ -306,7 +306,7 @@ Partial Public Class CFDI40
         'Solo se incluye en caso de que aplique
         If Not String.IsNullOrEmpty(TipoCadPago.Trim) Then
             Select Case TipoCadPago
-                Case "01" : pagos.Pago(NumPagos).TipoCadPago = c_TipoCadenaPago.Item01
+                Case "01" : pagos.Pago(NumPagos).TipoCadPago = c_TipoCadenaPago.Item01 : pagos.Pago(NumPagos).TipoCadPagoSpecified = True
             End Select
             pagos.Pago(NumPagos).CertPago = CertPago
             pagos.Pago(NumPagos).CadPago = CadPago

@@ -262,7 +262,7 @@ Partial Public Class CFDI40
                 ' The addenda is cleared in memory too. The save also repoints xmlMain at
                 ' TempWithOutAddenda.xml.
                 Me.Comprobante.Addenda = Nothing
-                salvaComprobante(System.AppDomain.CurrentDomain.BaseDirectory & "TempWithOutAddenda.xml")
+                salvaComprobante(System.AppDomain.CurrentDomain.BaseDirectory & "\TempWithOutAddenda.xml")
 
                 If Me.m_adicionales Is Nothing Then Me.m_adicionales = ""
 

@@ -9,17 +9,16 @@ Imports System.Xml.Serialization
 <System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.sat.gob.mx/sitio_internet/cfd/catalogos/CartaPorte")> _
 Public Enum c_CveTransporte
     ''' <summary>
-    ''' Written as the text "01", but the member's integer value is 0, so numeric casts are off
-    ''' by one.
+    ''' Each member's integer value equals its code, so the text "01" or the number 1 gives Item01.
     ''' </summary>
     <System.Xml.Serialization.XmlEnumAttribute("01")> _
-    Item01
+    Item01 = 1
     <System.Xml.Serialization.XmlEnumAttribute("02")> _
-    Item02
+    Item02 = 2
     <System.Xml.Serialization.XmlEnumAttribute("03")> _
-    Item03
+    Item03 = 3
     <System.Xml.Serialization.XmlEnumAttribute("04")> _
-    Item04
+    Item04 = 4
     <System.Xml.Serialization.XmlEnumAttribute("05")> _
-    Item05
+    Item05 = 5
 End Enum

@@ -69,7 +69,7 @@ Imports System.Runtime.InteropServices
     End Sub
 
     Public Sub datosReceptor(ByVal RFC As String, ByVal Nombre As String, ByVal DomicilioFiscalReceptor As String, ByVal RegimenFiscalReceptor As String, ByVal usoCFDI As String, Optional ByVal NumRegTributario As String = "", Optional ByVal residenciaFiscal As String = "")
-        fe.datosReceptor(RFC, Nombre, DomicilioFiscalReceptor, RegimenFiscalReceptor, usoCFDI, NumRegTributario, residenciaFiscal)
+        fe.datosReceptor(RFC, Nombre, DomicilioFiscalReceptor, RegimenFiscalReceptor, usoCFDI, residenciaFiscal, NumRegTributario)
     End Sub
 
 

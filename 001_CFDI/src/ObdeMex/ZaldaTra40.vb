@@ -393,6 +393,45 @@ Namespace ObdeMex
         End Sub
         
         ''' <summary>
+        ''' The record operations from here on have the blocking call only.
+        ''' </summary>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://facturacion.example/uuidSerieFolio", RequestNamespace:="http://facturacion.example/", ResponseNamespace:="http://facturacion.example/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function uuidSerieFolio(ByVal rfc As String, ByVal Serie As String, ByVal Folio As String) As String
+            Dim results() As Object = Me.Invoke("uuidSerieFolio", New Object() {rfc, Serie, Folio})
+            Return CType(results(0),String)
+        End Function
+        
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://facturacion.example/obtieneFactura", RequestNamespace:="http://facturacion.example/", ResponseNamespace:="http://facturacion.example/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function obtieneFactura(ByVal rfc As String, ByVal UUID As String) As String
+            Dim results() As Object = Me.Invoke("obtieneFactura", New Object() {rfc, UUID})
+            Return CType(results(0),String)
+        End Function
+        
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://facturacion.example/obtieneString", RequestNamespace:="http://facturacion.example/", ResponseNamespace:="http://facturacion.example/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function obtieneString(ByVal container As String, ByVal file As String) As String
+            Dim results() As Object = Me.Invoke("obtieneString", New Object() {container, file})
+            Return CType(results(0),String)
+        End Function
+        
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://facturacion.example/getGUIDVentaFromUUID", RequestNamespace:="http://facturacion.example/", ResponseNamespace:="http://facturacion.example/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function getGUIDVentaFromUUID(ByVal cuenta As String, ByVal uuid As String) As String
+            Dim results() As Object = Me.Invoke("getGUIDVentaFromUUID", New Object() {cuenta, uuid})
+            Return CType(results(0),String)
+        End Function
+        
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://facturacion.example/getGUIDVentaFromUUIDEgreso", RequestNamespace:="http://facturacion.example/", ResponseNamespace:="http://facturacion.example/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function getGUIDVentaFromUUIDEgreso(ByVal cuenta As String, ByVal uuid As String) As String
+            Dim results() As Object = Me.Invoke("getGUIDVentaFromUUIDEgreso", New Object() {cuenta, uuid})
+            Return CType(results(0),String)
+        End Function
+        
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://facturacion.example/getUUIDFromGuidVenta", RequestNamespace:="http://facturacion.example/", ResponseNamespace:="http://facturacion.example/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function getUUIDFromGuidVenta(ByVal cuenta As String, ByVal GUIDVenta As String) As String
+            Dim results() As Object = Me.Invoke("getUUIDFromGuidVenta", New Object() {cuenta, GUIDVenta})
+            Return CType(results(0),String)
+        End Function
+        
+        ''' <summary>
         ''' Cancels the pending async call started with this userState. The matching Completed event
         ''' then reports Cancelled as True, provided a handler is attached.
         ''' </summary>

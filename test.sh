@@ -9,4 +9,4 @@ export MONO_IOMAP=all
 dotnet build CFDI40.slnx
 trap stop_services EXIT
 start_services
-dotnet test tests/CFDI.Tests.vbproj --no-build
+dotnet test tests/CFDI.Tests.vbproj --no-build | tee /dev/stderr | sed -nE 's/.*Failed: +([0-9]+), Passed: +([0-9]+).*/\2 passed, \1 failed/p'

@@ -79,6 +79,8 @@ Public Class ComplementosTests
         Assert.Equal("2", partidas(0).Element(d + "aditionalQuantity").Value)
         Assert.Equal("BOX", partidas(0).Element(d + "palletInformation").Element(d + "description").@type)
         Assert.Equal("2024-01-02", partidas(0).Element(d + "extendedAttributes").Element(d + "lotNumber").@productionDate)
+        Assert.Equal({"extendedAttributes", "allowanceCharge", "tradeItemTaxInformation", "totalLineAmount"}, partidas(0).Elements().Skip(11).Select(Function(e) e.Name.LocalName).ToArray())
+        Assert.Equal("16", partidas(0).Element(d + "tradeItemTaxInformation").Element(d + "tradeItemTaxAmount").Element(d + "taxPercentage").Value)
         Assert.Null(partidas(1).Element(d + "Customs"))
         Assert.Null(partidas(1).Element(d + "tradeItemDescriptionInformation").@language)
         ' The total allowance list numbers its codes apart from the line item's: 21 is AJ here.

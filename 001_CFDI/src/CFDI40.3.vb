@@ -7,9 +7,8 @@ Partial Public Class CFDI40
 
     ''' <summary>
     ''' Totals every non-exempt transferred tax across all concepts, grouped by tax and rate, and
-    ''' adds one Traslados row per group. A rate is recognised only when TasaOCuota matches one of
-    ''' the listed strings exactly, with six decimals: "0.16" matches nothing, and any rate not
-    ''' listed is left out of the totals without notice. Amounts are summed before rounding, so two
+    ''' adds one Traslados row per group. A rate is recognised only when TasaOCuota equals one of
+    ''' the listed rates, and any rate not listed is left out of the totals without notice. Amounts are summed before rounding, so two
     ''' lines of 1.333 give 2.666, which rounds to 2.67, not 1.33 + 1.33 = 2.66. Any exception is
     ''' logged and swallowed, and rows added before the failure stay on the comprobante.
     ''' </summary>

@@ -309,6 +309,7 @@ Partial Public Class CFDI40
         allowancecharge(0).monetaryAmountOrPercentage.rate = New detallistaAllowanceChargeMonetaryAmountOrPercentageRate
         allowancecharge(0).monetaryAmountOrPercentage.rate.base = detallistaAllowanceChargeMonetaryAmountOrPercentageRateBase.INVOICE_VALUE
         allowancecharge(0).monetaryAmountOrPercentage.rate.percentage = MAPpercentage
+        Detallistas.lineItem(size).allowanceCharge = allowancecharge
 
 
         'taxinformation
@@ -353,6 +354,7 @@ Partial Public Class CFDI40
             Case 1
                 taxInfo(0).taxCategory = detallistaLineItemTradeItemTaxInformationTaxCategory.RETENIDO
         End Select
+        Detallistas.lineItem(size).tradeItemTaxInformation = taxInfo
 
         'totalLineAmount
         Detallistas.lineItem(size).totalLineAmount = New detallistaLineItemTotalLineAmount

@@ -40,13 +40,8 @@ Partial Public Class CFDI40
     ''' recordset.
     ''' </summary>
     Public Function rsFacturasporFechaUUID(ByVal RFC As String, ByVal fInicial As String, ByVal fFinal As String) As ADOR.Recordset
-        System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12
-        Dim wsTimbrado As New ObdeMex.ZaldaTra40
-        If Not String.IsNullOrEmpty(UrlWebService) Then
-            wsTimbrado.Url = UrlWebService
-        End If
         Dim convierteRs As New productossat
-        Dim dsFacturas As DataSet = wsTimbrado.FacturasporFechaUUID(RFC, fInicial, fFinal)
+        Dim dsFacturas As DataSet = servicioTimbrado().FacturasporFechaUUID(RFC, fInicial, fFinal)
         Return convierteRs.ConvertToRecordset(dsFacturas.Tables(0))
     End Function
 End Class

@@ -1,12 +1,13 @@
 # Starts and stops the stand-ins on 127.0.0.1 (sourced by test.sh and run-example.sh).
-# PAC (stamping service) on port 18080, SAT catalog service on 18081, SMTP (python3-aiosmtpd) on 18025.
+# PAC (stamping service) on port 18080, SAT catalog service on 18081. The mail test starts its own
+# SMTP server (Debian's python3-aiosmtpd) on 18026.
 STUBS_DIR="$(cd "$(dirname "${BASH_SOURCE[0]}")" && pwd)"
 export PATH="$STUBS_DIR:$PATH"   # vbnc, for CompilaCodigo under Mono
 
 install_debian_packages() {
-  if ! command -v mono >/dev/null || ! /usr/bin/python3 -c 'import aiosmtpd' 2>/dev/null; then
+  if ! command -v mono >/dev/null || ! command -v openssl >/dev/null || ! /usr/bin/python3 -c 'import aiosmtpd' 2>/dev/null; then
     apt-get update
-    DEBIAN_FRONTEND=noninteractive apt-get install -y mono-complete python3-aiosmtpd
+    DEBIAN_FRONTEND=noninteractive apt-get install -y mono-complete python3-aiosmtpd openssl
   fi
 }
 
@@ -22,8 +23,7 @@ start_services() {
   STUB_PIDS=""
   mono "$STUBS_DIR/PacService/bin/Debug/net48/PacService.exe" 18080 "${PAC_DATA:-$(mktemp -d)}" & STUB_PIDS="$STUB_PIDS $!"
   mono "$STUBS_DIR/CatalogService/bin/Debug/net48/CatalogService.exe" 18081 & STUB_PIDS="$STUB_PIDS $!"
-  /usr/bin/python3 -m aiosmtpd -n -l 127.0.0.1:18025 & STUB_PIDS="$STUB_PIDS $!"
-  wait_port 18080 && wait_port 18081 && wait_port 18025
+  wait_port 18080 && wait_port 18081
 }
 
 stop_services() {

@@ -9,4 +9,10 @@ export MONO_IOMAP=all
 dotnet build CFDI40.slnx
 trap stop_services EXIT
 start_services
-dotnet test tests/CFDI.Tests.vbproj --no-build | tee /dev/stderr | sed -nE 's/.*Failed: +([0-9]+), Passed: +([0-9]+).*/\2 passed, \1 failed/p'
+salida="$(mktemp)"
+rc=0
+dotnet test tests/CFDI.Tests.vbproj --no-build 2>&1 | tee "$salida" || rc=$?
+echo
+sed -nE 's/.*Failed: +([0-9]+), Passed: +([0-9]+).*/\2 passed, \1 failed/p' "$salida"
+rm -f "$salida"
+exit $rc

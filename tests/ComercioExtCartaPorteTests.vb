@@ -1,18 +1,6 @@
 Public Class ComercioExtCartaPorteTests
     Private Shared ReadOnly Salida As New Date(2024, 1, 15, 8, 0, 0)
 
-    ' An invoice with issuer, receiver and one concept, saved into a new temp folder ending in "/".
-    Private Shared Function Factura(tipo As String, exportacion As String) As CFDI.CFDI40
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "cce-cp-" & Guid.NewGuid().ToString("N")) & "/"
-        Directory.CreateDirectory(dir)
-        Dim fe As New CFDI.CFDI40(Nothing, dir & "no.cer", dir & "no.key", "x", dir, dir)
-        fe.datosComprobante("A", "1", Salida, "03", "", If(tipo = "traslado", "XXX", "USD"), 17.5D, tipo, exportacion, "PUE", "64000")
-        fe.datosEmisor("EKU9003173C9", "ESCUELA KEMPER URGATE", "601")
-        fe.datosReceptor("XEXX010101000", "CLIENTE", "64000", "616", "S01", "USA", "123456789")
-        fe.ConceptoNuevo("01010101", "P1", 1, "H87", "Pieza", "Producto", If(tipo = "traslado", 0D, 1234.57D), 0, "01")
-        Return fe
-    End Function
-
     ' Inserts the fragment, saves with salvaComprobante and reads the saved file back.
     Private Shared Function Guarda(fe As CFDI.CFDI40, fragmento As String, ByRef ns As XmlNamespaceManager) As XmlDocument
         Assert.Equal("Ok.", fe.InsertaComplementosinNS(fragmento))
@@ -43,7 +31,7 @@ Public Class ComercioExtCartaPorteTests
 
     <Fact>
     Public Sub FacturaDeExportacionLlevaElComercioExterior()
-        Dim fe = Factura("ingreso", "02")
+        Dim fe = Factura("ingreso", "USD", "02")
         fe.CreaComercioExt("", True, True, 0, "", "", True, 14, True, 0, "", True, 17.5D, True, 1234.5678D)
         fe.ComExtEmisor("", "Av. Reforma", "64000", True, "0901", "NLE", True, "07", True, "039", "100", "", "MEX", "")
         fe.ComExtPropietario("123456789", "USA")
@@ -91,7 +79,7 @@ Public Class ComercioExtCartaPorteTests
 
     <Fact>
     Public Sub TrasladoConCartaPorteDeAutotransporte()
-        Dim fe = Factura("traslado", "01")
+        Dim fe = Factura("traslado", "XXX")
         fe.CreaCartaPorte("CCC5ADB5-5B59-4C5A-9A45-2F8B2C1D3E4F", "No", "", "", "", "", "", "", "")
         Dim origen = fe.CartaPorteUbicaciones("Origen", "OR000001", "EKU9003173C9", "Almacen", "", "", "", "", "", Salida, "", 0)
         fe.CartaPorteDomicilio(origen, "Reforma", "100", "", "", "", "", "039", "NLE", "MEX", "64000")
@@ -130,7 +118,7 @@ Public Class ComercioExtCartaPorteTests
 
     <Fact>
     Public Sub ImportacionConCartaPorteMaritima()
-        Dim fe = Factura("traslado", "01")
+        Dim fe = Factura("traslado", "XXX")
         fe.CreaCartaPorte("CCC5ADB5-5B59-4C5A-9A45-2F8B2C1D3E4F", "si", "IMD", "Entrada", "02", "USA", "", "", "")
         fe.CartaPorteUbicaciones("Origen", "OR000001", "XEXX010101000", "Shipper", "123456", "USA", "PM001", "Houston", "Altura", Salida, "02", 0)
         fe.CartaPorteUbicaciones("Destino", "DE000001", "EKU9003173C9", "", "", "", "PM049", "Veracruz", "Altura", Salida.AddDays(4), "03", 1500)

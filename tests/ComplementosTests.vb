@@ -4,18 +4,6 @@ Public Class ComplementosTests
     Private Shared ReadOnly xsi As XNamespace = "http://www.w3.org/2001/XMLSchema-instance"
     Private Shared ReadOnly cfdi As XNamespace = "http://www.sat.gob.mx/cfd/4"
 
-    ' An invoice with one concept, working in a new temporary directory.
-    Private Shared Function Factura() As CFDI.CFDI40
-        Dim fe As New CFDI.CFDI40()
-        fe.DirectorioDeTrabajo = Path.Combine(Path.GetTempPath(), "complementos-" & Guid.NewGuid().ToString("N")) & "/"
-        Directory.CreateDirectory(fe.DirectorioDeTrabajo)
-        fe.datosComprobante("A", "1", New Date(2024, 3, 15, 10, 30, 0), "01", "", "MXN", 1, "ingreso", "01", "PUE", "64000")
-        fe.datosEmisor("EKU9003173C9", "EMISOR DE PRUEBA", "601")
-        fe.datosReceptor("XAXX010101000", "PUBLICO EN GENERAL", "64000", "616", "S01")
-        fe.ConceptoNuevo("01010101", "", 1, "H87", "Pieza", "Articulo", 100, 0, "01")
-        Return fe
-    End Function
-
     ' Inserts the fragment as generaFacturaElectronica does, saves, and reads the file back.
     Private Shared Function Guarda(fe As CFDI.CFDI40, fragmento As String, ns As XNamespace, nombre As String, xsd As String) As XElement
         If fragmento IsNot Nothing Then Assert.Equal("Ok.", fe.InsertaComplementosinNS(fragmento))
@@ -79,7 +67,8 @@ Public Class ComplementosTests
         Assert.Equal("2", partidas(0).Element(d + "aditionalQuantity").Value)
         Assert.Equal("BOX", partidas(0).Element(d + "palletInformation").Element(d + "description").@type)
         Assert.Equal("2024-01-02", partidas(0).Element(d + "extendedAttributes").Element(d + "lotNumber").@productionDate)
-        Assert.Equal({"extendedAttributes", "allowanceCharge", "tradeItemTaxInformation", "totalLineAmount"}, partidas(0).Elements().Skip(11).Select(Function(e) e.Name.LocalName).ToArray())
+        ' A line item carries no allowance: the schema gives it only the line form, which this library doesn't build.
+        Assert.Equal({"extendedAttributes", "tradeItemTaxInformation", "totalLineAmount"}, partidas(0).Elements().Skip(11).Select(Function(e) e.Name.LocalName).ToArray())
         Assert.Equal("16", partidas(0).Element(d + "tradeItemTaxInformation").Element(d + "tradeItemTaxAmount").Element(d + "taxPercentage").Value)
         Assert.Null(partidas(1).Element(d + "Customs"))
         Assert.Null(partidas(1).Element(d + "tradeItemDescriptionInformation").@language)
@@ -178,10 +167,10 @@ Public Class ComplementosTests
         ' Each amount is rounded to 2 decimals before the total is summed.
         Assert.Equal(3.57D, fe.impLocal.TotaldeTraslados)
 
-        ' generaFacturaElectronica computes the total, inserts the complement and saves before
-        ' sealing; this invoice has no key, so it stops at the seal.
-        Assert.Contains("Error", fe.generaFacturaElectronica())
-        Assert.Equal(102.57D, fe.Comprobante.Total)
+        ' generaFacturaElectronica computes the total, inserts the complement, saves and stamps.
+        fe.sinPDF = True
+        Assert.Equal("Ok.", fe.generaFacturaElectronica())
+        Assert.Equal(118.57D, fe.Comprobante.Total)
 
         Dim imp = Lee(fe, l, "ImpuestosLocales", "http://www.sat.gob.mx/sitio_internet/cfd/implocal/implocal.xsd")
         Assert.Equal({"RetencionesLocales", "TrasladosLocales", "TrasladosLocales"}, imp.Elements().Select(Function(e) e.Name.LocalName).ToArray())
@@ -226,7 +215,7 @@ Public Class ComplementosTests
         Dim doc As XDocument = XDocument.Load(archivo)
         Assert.Equal("7", doc.Root.Element(cfdi + "Addenda").Element("Proveedor").@numero)
         Assert.Single(doc.Descendants(XName.Get("LeyendasFiscales", "http://www.sat.gob.mx/leyendasFiscales")))
-        Assert.Equal("EKU9003173C9", doc.Root.Element(cfdi + "Emisor").@Rfc)
+        Assert.Equal("EPR010101AB1", doc.Root.Element(cfdi + "Emisor").@Rfc)
     End Sub
 
     <Fact>

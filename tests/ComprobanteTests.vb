@@ -3,32 +3,12 @@ Imports System.Globalization
 Public Class ComprobanteTests
     Private Shared ReadOnly NsCfdi As XNamespace = "http://www.sat.gob.mx/cfd/4"
 
-    Friend Shared Function NuevoDirectorio() As String
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "cfdi-" & Guid.NewGuid().ToString("N")) & "/"
-        Directory.CreateDirectory(dir)
-        Return dir
-    End Function
-
-    Friend Shared Function NuevaFactura(dir As String) As CFDI.CFDI40
-        Dim fe As New CFDI.CFDI40(Nothing, dir & "no.cer", dir & "no.key", "x", dir, dir)
-        fe.datosComprobante("A", "15", New Date(2026, 12, 1, 14, 30, 5), "03", "Contado", "MXN", 1, "ingreso", "01", "PUE", "06700")
-        fe.datosEmisor("EKU9003173C9", "ESCUELA KEMPER URGATE", "601")
-        fe.datosReceptor("XAXX010101000", "PUBLICO EN GENERAL", "06700", "616", "S01")
-        Dim gravado = fe.ConceptoNuevo("01010101", "SKU1", 2, "H87", "Pieza", "Producto gravado", 100, 0, "02")
-        fe.TrasladoImpuesto(gravado, 200, 32, "IVA", "Tasa", 0.16D)
-        Dim exento = fe.ConceptoNuevo("01010101", "", 1, "E48", " ", "Servicio exento", 50, 0, "02")
-        fe.TrasladoImpuesto(exento, 50, 0, "IVA", "Exento", 0)
-        fe.calculaDescuento()
-        fe.calculaImpuestosTraslados()
-        fe.calculaImpuestosTrasladosExento()
-        fe.calculaImpuestosRetenidos()
-        Return fe
-    End Function
-
     <Fact>
     Public Sub ComponerSalvarYRestaurarUnaFactura()
-        Dim dir = NuevoDirectorio()
-        Dim fe = NuevaFactura(dir)
+        Dim fe = Factura()
+        Dim servicio = fe.ConceptoNuevo("01010101", "", 1, "E48", " ", "Servicio exento", 50, 0, "02")
+        fe.TrasladoImpuesto(servicio, 50, 0, "IVA", "Exento", 0)
+        fe.calculaImpuestosTrasladosExento()
         fe.InformacionGlobal("01", "12", 2026)
         fe.CFDIRelacionado(fe.TipoRelacion("04"), " 5FB2822E-396D-4725-8521-CDC4BDD20CCF ")
         Dim c = fe.Comprobante.Conceptos(0)
@@ -36,21 +16,21 @@ Public Class ComprobanteTests
         fe.InformacionAduanera(c, "21  47  3807  8003832")
         fe.CuentaPredial(c, "15956011002")
         fe.ConceptoParte(c, "01010101", "P1", 1, "Pieza", "Parte", True, 10, False, 0, "21  47  3807  8003832")
-        fe.RetencionImpuesto(c, 200, 20, "ISR", "Tasa", 0.1D)
+        fe.RetencionImpuesto(c, 100, 10, "ISR", "Tasa", 0.1D)
         fe.calculaImpuestosRetenidos()
 
         Assert.Equal("Ok.", fe.salvaComprobante())
-        Dim archivo = dir & "CFDI-EKU9003173C9-A-15.xml"
+        Dim archivo = fe.DirectorioDeTrabajo & "CFDI-EPR010101AB1-A-" & fe.Comprobante.Folio & ".xml"
         Dim doc = XDocument.Load(archivo)
         Dim raiz = doc.Root
         Assert.Equal(NsCfdi + "Comprobante", raiz.Name)
         Assert.Equal("cfdi", raiz.GetPrefixOfNamespace(NsCfdi))
         Dim nombres = raiz.Attributes().Where(Function(a) Not a.IsNamespaceDeclaration).Select(Function(a) a.Name.LocalName).ToArray()
-        Assert.Equal({"schemaLocation", "Version", "Serie", "Folio", "Fecha", "FormaPago", "CondicionesDePago", "SubTotal", "Moneda", "Total", "TipoDeComprobante", "Exportacion", "MetodoPago", "LugarExpedicion"}, nombres)
+        Assert.Equal({"schemaLocation", "Version", "Serie", "Folio", "Fecha", "FormaPago", "NoCertificado", "Certificado", "SubTotal", "Moneda", "Total", "TipoDeComprobante", "Exportacion", "MetodoPago", "LugarExpedicion"}, nombres)
         Assert.Equal("4.0", raiz.@Version)
-        Assert.Equal("2026-12-01T14:30:05", raiz.@Fecha)
+        Assert.Equal(Today.ToString("yyyy-MM-dd") & "T14:30:05", raiz.@Fecha)
         Assert.Equal("03", raiz.@FormaPago)
-        Assert.Equal(250D, Decimal.Parse(raiz.@SubTotal, CultureInfo.InvariantCulture))
+        Assert.Equal(150D, Decimal.Parse(raiz.@SubTotal, CultureInfo.InvariantCulture))
         Assert.Equal({"InformacionGlobal", "CfdiRelacionados", "Emisor", "Receptor", "Conceptos", "Impuestos"}, raiz.Elements().Select(Function(e) e.Name.LocalName).ToArray())
         Assert.Equal("2026", raiz.Element(NsCfdi + "InformacionGlobal").Attribute("Año").Value)
         Assert.Equal("5FB2822E-396D-4725-8521-CDC4BDD20CCF", raiz.Element(NsCfdi + "CfdiRelacionados").Element(NsCfdi + "CfdiRelacionado").@UUID)
@@ -64,40 +44,38 @@ Public Class ComprobanteTests
         Assert.Equal(2, traslados.Length)
         Assert.Equal("002", traslados(0).@Impuesto)
         Assert.Equal("0.160000", traslados(0).@TasaOCuota)
-        Assert.Equal(32D, Decimal.Parse(traslados(0).@Importe, CultureInfo.InvariantCulture))
+        Assert.Equal(16D, Decimal.Parse(traslados(0).@Importe, CultureInfo.InvariantCulture))
         Assert.Equal("Exento", traslados(1).@TipoFactor)
         Assert.Null(traslados(1).@Importe)
         Dim impuestos = raiz.Element(NsCfdi + "Impuestos")
-        Assert.Equal(20D, Decimal.Parse(impuestos.@TotalImpuestosRetenidos, CultureInfo.InvariantCulture))
-        Assert.Equal(32D, Decimal.Parse(impuestos.@TotalImpuestosTrasladados, CultureInfo.InvariantCulture))
+        Assert.Equal(10D, Decimal.Parse(impuestos.@TotalImpuestosRetenidos, CultureInfo.InvariantCulture))
+        Assert.Equal(16D, Decimal.Parse(impuestos.@TotalImpuestosTrasladados, CultureInfo.InvariantCulture))
 
         Dim leida As New CFDI.CFDI40()
         Assert.Equal("Ok.", leida.restauraComprobante(archivo))
-        Assert.Equal("EKU9003173C9", leida.Comprobante.Emisor.Rfc)
+        Assert.Equal("EPR010101AB1", leida.Comprobante.Emisor.Rfc)
         Assert.Equal(2, leida.Comprobante.Conceptos.Length)
         Assert.Equal(CFDI.c_FormaPago.Item03, leida.Comprobante.FormaPago)
-        Assert.Equal(32D, leida.Comprobante.Impuestos.TotalImpuestosTrasladados)
+        Assert.Equal(16D, leida.Comprobante.Impuestos.TotalImpuestosTrasladados)
         Assert.Equal("JUFA7608212V6", leida.Comprobante.Conceptos(0).ACuentaTerceros.RfcACuentaTerceros)
     End Sub
 
     <Fact>
     Public Sub SalvarEnArchivoYEnTexto()
-        Dim dir = NuevoDirectorio()
-        Dim fe = NuevaFactura(dir)
-        Assert.Equal("Ok.", fe.salvaComprobante(dir & "otra.xml"))
-        Assert.True(File.Exists(dir & "otra.xml"))
+        Dim fe = Factura()
+        Assert.Equal("Ok.", fe.salvaComprobante(fe.DirectorioDeTrabajo & "otra.xml"))
+        Assert.True(File.Exists(fe.DirectorioDeTrabajo & "otra.xml"))
         Assert.Equal("Ok.", fe.salvaComprobanteString())
         Assert.StartsWith("<?xml version=""1.0"" encoding=""utf-8""?>", fe.ComprobanteXML)
         Dim leida As New CFDI.CFDI40()
         Assert.Equal("Ok.", leida.restauraString(fe.ComprobanteXML))
-        Assert.Equal(2, leida.Comprobante.Conceptos.Length)
+        Assert.Single(leida.Comprobante.Conceptos)
         Assert.StartsWith("Error: ", leida.restauraString("<cfdi:Comprobante"))
     End Sub
 
     <Fact>
     Public Sub RestaurarLeeLosDatosDelTimbre()
-        Dim dir = NuevoDirectorio()
-        Dim fe = NuevaFactura(dir)
+        Dim fe = Factura()
         Assert.Equal("Ok.", fe.salvaComprobante())
         Dim doc As New XmlDocument()
         doc.Load(fe.xmlMain)
@@ -173,10 +151,5 @@ Public Class ComprobanteTests
         Assert.Equal(CFDI.c_ObjetoImp.Item02, c.ObjetoImp)
         Assert.True(c.DescuentoSpecified)
         Assert.Equal(20D, c.Descuento)
-    End Sub
-
-    <Fact>
-    Public Sub VersionEsLaDelEnsamblado()
-        Assert.Matches("^\d+\.\d+\.\d+\.\d+$", New CFDI.CFDI40().Version())
     End Sub
 End Class

@@ -12,4 +12,23 @@ Public Class FacadeTests
         Assert.Equal("123456789", fe.Comprobante.Receptor.NumRegIdTrib)
     End Sub
 
+    ' Catalog codes reach CFDI40 as the text given, and a payment's certificate as the Base64 given.
+    <Fact>
+    Public Sub ClavesYBase64LleganComoSeDan()
+        Dim facade As New CFDISAT.CFDISAT40()
+        Dim fe As CFDI.CFDI40 = facade.nuevoDocumento()
+        facade.ConceptoNuevo2("01010101", "", 1, "H87", "", "Articulo", 10, 0, "01")
+        Assert.Equal(CFDI.c_ObjetoImp.Item01, fe.Comprobante.Conceptos(0).ObjetoImp)
+
+        facade.CreaCartaPorte("id", "No", "", "", "", "", "", "", "")
+        facade.CartaPorteMercancias("KGM", 0, 0, "")
+        facade.CartaPorteTransFerroviario("TS01", "TT01", "", "")
+        facade.CartaPorteTransFerrCarroCont(facade.CartaPorteTransFerrCarro("TC01", "MC-1", "G-1", 20), "TC02", 2000, 18000)
+        Assert.Equal("TC02", fe.CartaPorte.Mercancias.TransporteFerroviario.Carro(0).Contenedor(0).TipoContenedor)
+
+        facade.creaPagos("2024-05-30T10:15:00", "03", "MXN", 1, 100, "", "", "", "", "", "", "01", "MIIBCv8=", "||cadena||", "")
+        Dim pago As XElement = XElement.Parse(fe.pagosXML()).Elements().Last()
+        Assert.Equal({"MIIBCv8=", Nothing}, {pago.@CertPago, pago.@SelloPago})
+    End Sub
+
 End Class

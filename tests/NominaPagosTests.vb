@@ -9,16 +9,6 @@ Public Class NominaPagosTests
     Private Shared ReadOnly nom As XNamespace = "http://www.sat.gob.mx/nomina12"
     Private Shared ReadOnly pag As XNamespace = "http://www.sat.gob.mx/Pagos20"
 
-    Private Shared Function Nuevo(tipo As String, moneda As String) As CFDI.CFDI40
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "nompag-" & Guid.NewGuid().ToString("N")) & "/"
-        Directory.CreateDirectory(dir)
-        Dim fe As New CFDI.CFDI40(Nothing, dir & "no.cer", dir & "no.key", "x", dir, dir)
-        fe.datosComprobante("N", "7", New Date(2024, 5, 31, 12, 0, 0), "99", "", moneda, 0, tipo, "01", "PUE", "06000")
-        fe.datosEmisor("EKU9003173C9", "ESCUELA KEMPER URGATE", "601")
-        fe.datosReceptor("XOJI740919U48", "INGRID XODAR JIMENEZ", "76028", "605", "CN01")
-        Return fe
-    End Function
-
     ' Inserts the fragment, saves twice (the namespace and schema location must still appear once)
     ' and loads the file back.
     Private Shared Function GuardaYLee(fe As CFDI.CFDI40, fragmento As String, prefijo As String, ns As XNamespace, xsd As String) As XElement
@@ -37,7 +27,7 @@ Public Class NominaPagosTests
 
     <Fact>
     Public Sub ReciboDeNominaSeGuardaConSusTotales()
-        Dim fe As CFDI.CFDI40 = Nuevo("nomina", "MXN")
+        Dim fe As CFDI.CFDI40 = Factura("nomina")
         fe.creaNomina("Nomina ordinaria", New Date(2024, 5, 31), New Date(2024, 5, 16), New Date(2024, 5, 31), 15)
         fe.nominaEmisor("", "B5510768108", "")
         fe.nominaReceptor("XOJI740919MDFDMN02", "12345678901", New Date(2015, 1, 1), "P487W", "01", True, False, True, "01",
@@ -74,7 +64,7 @@ Public Class NominaPagosTests
 
     <Fact>
     Public Sub ReciboDePagoSeGuardaConDocumentoImpuestosYTotales()
-        Dim fe As CFDI.CFDI40 = Nuevo("pago", "XXX")
+        Dim fe As CFDI.CFDI40 = Factura("pago", "XXX")
         Dim pago As CFDI.PagosPago = fe.creaPagos("2024-05-30T10:15:00", "03", "MXN", 1, 1160, "", "", "", "", "", "")
         Dim doc As CFDI.PagosPagoDoctoRelacionado = fe.creaDoctoRelacionado(pago, "5FB2822E-396D-4725-8521-CDC4BDD20CCF", "A", "100", "MXN", 1, 1, 1160, 1160, 0, "02")
         fe.PagosImpuestosRetDR(doc, 1000, "ISR", "Tasa", "0.100000", 100)
@@ -109,8 +99,7 @@ Public Class NominaPagosTests
     End Sub
     <Fact>
     Public Sub NominaSinDeduccionesNiOtrosPagosOmiteLoNoDado()
-        Dim fe As CFDI.CFDI40 = Nuevo("nomina", "MXN")
-        fe.ConceptoNuevo("01010101", "", 1, "H87", "Pieza", "Previo", 10, 0, "02")
+        Dim fe As CFDI.CFDI40 = Factura("nomina")
         fe.ConceptoNuevo("01010101", "", 1, "H87", "Pieza", "Previo", 20, 0, "02")
         fe.creaNomina("Nomina extraordinaria", New Date(2024, 5, 31), New Date(2024, 5, 16), New Date(2024, 5, 31), 15)
         fe.nominaEmisor("", "B5510768108", "", "IM", 100)
@@ -138,7 +127,7 @@ Public Class NominaPagosTests
 
     <Fact>
     Public Sub PagoDejaUnSoloConceptoYOmiteLoOpcionalNoDado()
-        Dim fe As CFDI.CFDI40 = Nuevo("pago", "XXX")
+        Dim fe As CFDI.CFDI40 = Factura("pago", "XXX")
         fe.ConceptoNuevo("01010101", "", 1, "H87", "Pieza", "Previo", 10, 0, "02")
         Dim p1 As CFDI.PagosPago = fe.creaPagos("2024-05-30T10:15:00", "99", "USD", 0, 50, "", "", "", "", "", "", "01", {1, 2}, "||cadena||", {3})
         Dim doc As CFDI.PagosPagoDoctoRelacionado = fe.creaDoctoRelacionado(p1, "5FB2822E-396D-4725-8521-CDC4BDD20CCF", "", "", "USD", 0, 2, 50, 50, 0, "02")

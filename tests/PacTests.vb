@@ -1,27 +1,7 @@
 ' Stamping at the PAC, cancelling and querying, and the after-stamp script (issue 7), against the PAC
-' stand-in that test.sh starts on 127.0.0.1:18080. Certificate and key: data/prueba.cer, data/prueba.key.
+' stand-in that test.sh starts on 127.0.0.1:18080.
 Public Class PacTests
-    Private Shared ReadOnly Salida As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c) & "/"
-    Private Const Url As String = "http://127.0.0.1:18080/ZaldaTra40.asmx"
-    Private Const Rfc As String = "EPA010101AB1"
-    Private Shared folios As Integer = 0
-
-    Private Shared Function NuevoFolio() As String
-        Return Now.ToString("HHmmss") & Threading.Interlocked.Increment(folios).ToString()
-    End Function
-
-    ' An invoice as a host fills one: one concept of 100 with its 16% VAT.
-    Private Shared Function Factura(tipo As String, Optional comando As String = "") As CFDI.CFDI40
-        Dim trabajo As String = Path.Combine(Path.GetTempPath(), "pac-" & Guid.NewGuid().ToString()) & "/"
-        Directory.CreateDirectory(trabajo)
-        Dim cfdi As New CFDI.CFDI40(Nothing, Salida & "data/prueba.cer", Salida & "data/prueba.key", "12345678a", trabajo, Salida, "SHA256", comando, Url)
-        cfdi.datosComprobante("A", NuevoFolio(), Now, "01", "", "MXN", 1, tipo, "01", "PUE", "06000")
-        cfdi.datosEmisor(Rfc, "EMPRESA DE PRUEBA", "601")
-        cfdi.datosReceptor("XAXX010101000", "PUBLICO EN GENERAL", "06000", "616", "S01")
-        cfdi.TrasladoImpuesto(cfdi.ConceptoNuevo("01010101", "P1", 1, "H87", "Pieza", "Producto & servicio", 100, 0, "02"), 100, 16, "IVA", "Tasa", 0.16D)
-        cfdi.calculaImpuestosTraslados()
-        Return cfdi
-    End Function
+    Private Const Rfc As String = "EPR010101AB1"
 
     Private Shared Function Timbrada(Optional tipo As String = "ingreso") As CFDI.CFDI40
         Dim cfdi As CFDI.CFDI40 = Factura(tipo)
@@ -32,7 +12,8 @@ Public Class PacTests
 
     <Fact>
     Public Sub GeneraFacturaElectronicaTimbraGuardaCargaYCorreElScript()
-        Dim cfdi As CFDI.CFDI40 = Factura("ingreso")
+        ' The PAC takes the seal only over the chain with the description's '>' and '<' as typed.
+        Dim cfdi As CFDI.CFDI40 = Factura()
         Assert.Equal("Ok.", cfdi.generaFacturaElectronica(ventas:=cfdi.GetUUID()))
         Assert.Matches("^[0-9A-F]{8}-[0-9A-F]{4}-[0-9A-F]{4}-[0-9A-F]{4}-[0-9A-F]{12}$", cfdi.UUID)
         Assert.Equal(cfdi.Comprobante.Sello, cfdi.SelloCFD)
@@ -46,9 +27,9 @@ Public Class PacTests
 
     <Fact>
     Public Sub DesdeUnXmlSellaLoQueNoTieneSelloYConSinPDFLoDejaEnMemoria()
-        Dim origen As CFDI.CFDI40 = Factura("ingreso")
+        Dim origen As CFDI.CFDI40 = Factura()
         Assert.Equal("Ok.", origen.salvaComprobanteString())
-        Dim cfdi As CFDI.CFDI40 = Factura("ingreso")
+        Dim cfdi As CFDI.CFDI40 = Factura()
         cfdi.sinPDF = True
         Assert.Equal("Ok.", cfdi.generaFacturaElectronica(xmlString:=origen.ComprobanteXML))
         Assert.Equal(origen.Comprobante.Folio, cfdi.Comprobante.Folio)
@@ -59,12 +40,12 @@ Public Class PacTests
 
     <Fact>
     Public Sub UnRechazoDelPacRegresaSuTextoSinCargarNada()
-        Dim origen As CFDI.CFDI40 = Factura("ingreso")
+        Dim origen As CFDI.CFDI40 = Factura()
         origen.generaSello()
         Assert.Equal("Ok.", origen.salvaComprobanteString())
         ' Sealed, then changed: the seal no longer matches the original chain.
         Dim alterada As String = origen.ComprobanteXML.Replace("PUBLICO EN GENERAL", "OTRO RECEPTOR")
-        Dim cfdi As CFDI.CFDI40 = Factura("ingreso")
+        Dim cfdi As CFDI.CFDI40 = Factura()
         Dim respuesta As String = cfdi.generaFacturaElectronica(xmlString:=alterada)
         Assert.Contains("</ERROR>", respuesta)
         Assert.Contains("sello", respuesta)
@@ -74,7 +55,7 @@ Public Class PacTests
 
     <Fact>
     Public Sub ConComandoDistintoNoTimbraSoloCorreElScriptYTrasladoVaEnCeros()
-        Dim cfdi As CFDI.CFDI40 = Factura("traslado", "SINTIMBRE")
+        Dim cfdi As CFDI.CFDI40 = Factura("traslado", comando:="SINTIMBRE")
         Assert.Equal("Ok.", cfdi.generaFacturaElectronica())
         Assert.Null(cfdi.UUID)
         Assert.Equal("SINTIMBRE", cfdi.Comando)
@@ -83,19 +64,8 @@ Public Class PacTests
     End Sub
 
     <Fact>
-    Public Sub TotalConYSinImpuestosLocales()
-        Assert.Equal(116D, Timbrada().Comprobante.Total)
-        Dim cfdi As CFDI.CFDI40 = Factura("ingreso")
-        cfdi.trasladosLocales("ISH", 3, 3)
-        cfdi.retencionesLocales("CEDULAR", 1, 1)
-        cfdi.sinPDF = True
-        Assert.Equal("Ok.", cfdi.generaFacturaElectronica())
-        Assert.Equal(118D, cfdi.Comprobante.Total)
-    End Sub
-
-    <Fact>
     Public Sub CompilaCodigoCorreElMainDelScriptOMuestraLosErrores()
-        Dim cfdi As CFDI.CFDI40 = Factura("ingreso")
+        Dim cfdi As CFDI.CFDI40 = Factura()
         Assert.Equal("Ok.", cfdi.CompilaCodigo("Public Class ZaldaTra" & vbLf & "Public MainCfdi As Object" & vbLf &
             "Public Sub Main()" & vbLf & "MainCfdi.Comprobante.Folio = ""SCRIPT""" & vbLf & "End Sub" & vbLf & "End Class"))
         Assert.Equal("SCRIPT", cfdi.Comprobante.Folio)
@@ -120,19 +90,22 @@ Public Class PacTests
 
     <Fact>
     Public Sub ConsultaTimbresCuentaLosDelRfcYValidaDatosFSeRechaza()
-        Dim cfdi As CFDI.CFDI40 = Factura("ingreso")
-        Dim antes As Integer = CInt(cfdi.ConsultaTimbres(Rfc))
-        Timbrada()
-        Assert.Equal(antes + 1, CInt(cfdi.ConsultaTimbres(Rfc)))
-        Dim respuesta As String = cfdi.ValidaDatosF("ZAL010101AB1", Rfc, "EMPRESA DE PRUEBA", "06000")
+        ' An issuer no other test class stamps for, as those run alongside this one.
+        Dim cfdi As CFDI.CFDI40 = Factura()
+        cfdi.datosEmisor("EPA010101AB1", "EMPRESA DE PRUEBA", "601")
+        cfdi.sinPDF = True
+        Dim antes As Integer = CInt(cfdi.ConsultaTimbres("EPA010101AB1"))
+        Assert.Equal("Ok.", cfdi.generaFacturaElectronica())
+        Assert.Equal(antes + 1, CInt(cfdi.ConsultaTimbres("EPA010101AB1")))
+        Dim respuesta As String = cfdi.ValidaDatosF("ZAL010101AB1", "EPA010101AB1", "EMPRESA DE PRUEBA", "06000")
         Assert.Contains("Licencia no válida", respuesta)
         Assert.Contains("</ERROR>", respuesta)
     End Sub
 
     <Fact>
-    Public Sub LosRegistrosDelPacPorCFDISAT40()
+    Public Sub LosRegistrosDelPacYLaAdendaPorCFDISAT40()
         Dim sat As New CFDISAT.CFDISAT40()
-        Dim fe As CFDI.CFDI40 = sat.nuevaFacturaElectronica(Nothing, Salida & "data/prueba.cer", Salida & "data/prueba.key", "12345678a", Path.GetTempPath(), Salida, "SHA256", "", Url)
+        Dim fe As CFDI.CFDI40 = sat.nuevaFacturaElectronica(Nothing, Salida & "data/prueba.cer", Salida & "data/prueba.key", "12345678a", NuevoDirectorio(), Salida, "SHA256", "", UrlPac)
         fe.sinPDF = True
         Dim folio As String = NuevoFolio()
         sat.datosComprobante("B", folio, Now, "01", "", "MXN", 1, "ingreso", "01", "PUE", "06000")
@@ -141,8 +114,10 @@ Public Class PacTests
         sat.ConceptoNuevo("01010101", "P1", 1, "H87", "Pieza", "Producto", 100, 0, "01")
         Dim venta As String = sat.GetUUID()
         Assert.NotEqual(venta, sat.GetUUID())
+        sat.Adenda("<Pedido Numero=""P-77""/>")
         Assert.Equal("Ok.", sat.generaFacturaElectronica(ventas:=venta))
         Dim uuid As String = sat.UUID()
+        Assert.Equal("P-77", XDocument.Parse(sat.ComprobanteXML()).Root.Element(XName.Get("Addenda", "http://www.sat.gob.mx/cfd/4")).Element("Pedido").@Numero)
         Assert.Equal("True", sat.ventaFacturada(Rfc, venta))
         Assert.Equal("False", sat.ventaFacturada(Rfc, sat.GetUUID()))
         Assert.Equal(uuid, sat.uuidSerieFolio(Rfc, "B", folio))

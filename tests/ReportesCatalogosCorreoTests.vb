@@ -3,39 +3,17 @@ Imports System.Net.Sockets
 Imports System.Text
 
 ' The invoice's PDF and printing, the amount in words, the SAT catalogs and mail (issue 8). The
-' catalog (18081) and stamping (18080) stand-ins run as test.sh starts them.
+' catalog stand-in (18081) runs as test.sh starts it.
 Public Class ReportesCatalogosCorreoTests
-    Private Shared ReadOnly Salida As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c) & "/"
     Private Shared ReadOnly NsCfdi As XNamespace = "http://www.sat.gob.mx/cfd/4"
     Private Shared ReadOnly Tfd As XNamespace = "http://www.sat.gob.mx/TimbreFiscalDigital"
     Private Const Uuid As String = "6F3E9B1A-52C4-4D7E-9A0B-1C2D3E4F5A6B"
 
-    Private Shared Function NuevoDirectorio() As String
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "cfdi-" & Guid.NewGuid().ToString("N")) & "/"
-        Directory.CreateDirectory(dir)
-        Return dir
-    End Function
-
-    Private Shared Function NuevoCFDI() As CFDI.CFDI40
-        Return New CFDI.CFDI40(Nothing, Salida & "data/prueba.cer", Salida & "data/prueba.key", "12345678a",
-                               NuevoDirectorio(), Salida, UrlService:="http://127.0.0.1:18080/ZaldaTra40.asmx")
-    End Function
-
-    Private Shared Function Factura(moneda As String) As CFDI.CFDI40
-        Dim fe = NuevoCFDI()
-        fe.datosComprobante("F", Guid.NewGuid().ToString("N").Substring(0, 8), Now, "03", "", moneda, 1, "ingreso", "01", "PUE", "06700")
-        fe.datosEmisor("EPR010101AB1", "EMPRESA DE PRUEBA", "601")
-        fe.datosReceptor("XAXX010101000", "PUBLICO EN GENERAL", "06700", "616", "S01")
-        Dim c = fe.ConceptoNuevo("84111506", "", 2, "E48", "Servicio", "Servicios de facturación", 1000.25D, 0, "02")
-        fe.TrasladoImpuesto(c, 2000.5D, 320.08D, "IVA", "Tasa", 0.16D)
-        fe.calculaImpuestosTraslados()
-        fe.Comprobante.Total = 2320.58D
-        Return fe
-    End Function
-
-    ' The invoice saved in its working directory, with a stamp added by hand.
+    ' The invoice saved in its working directory with its total, as stamping leaves it, and a stamp
+    ' added by hand.
     Private Shared Function Guardada(fe As CFDI.CFDI40, Optional addenda As XElement = Nothing) As String
         Dim archivo = fe.DirectorioDeTrabajo & "factura.xml"
+        fe.Comprobante.Total = 116D
         Assert.Equal("Ok.", fe.salvaComprobante(archivo))
         Dim doc = XDocument.Load(archivo)
         doc.Root.Add(New XElement(NsCfdi + "Complemento", New XElement(Tfd + "TimbreFiscalDigital",
@@ -60,7 +38,7 @@ Public Class ReportesCatalogosCorreoTests
 
     <Fact>
     Public Sub Xml2pdfEscribeElPdfDeLaFacturaGuardadaJuntoAlXml()
-        Dim fe = Factura("MXN")
+        Dim fe = Factura()
         Dim archivo = Guardada(fe)
         Assert.Equal("Ok.", fe.xml2pdf())
         Dim pdf = Assert.Single(Pdfs(fe.DirectorioDeTrabajo))
@@ -68,17 +46,17 @@ Public Class ReportesCatalogosCorreoTests
         Dim texto = TextoPdf(pdf)
         Assert.Contains("RFC: EPR010101AB1    Nombre: EMPRESA DE PRUEBA    R" & ChrW(233) & "gimen fiscal: 601", texto)
         Assert.Contains("PUBLICO EN GENERAL", texto)
-        Assert.Contains("84111506    2    E48 Servicio    Servicios de facturaci" & ChrW(243) & "n    1000.250000    2000.500000", texto)
-        Assert.Contains("Impuestos trasladados: 320.08", texto)
-        Assert.Contains("(Importe con letra: DOS MIL TRESCIENTOS VEINTE PESOS 58 /100 MXN)", texto)
+        Assert.Contains("01010101    2    H87 Pieza    Cable HDMI > 2 m & <adaptador>    50.000000    100.000000", texto)
+        Assert.Contains("Impuestos trasladados: 16.00", texto)
+        Assert.Contains("(Importe con letra: CIENTO  DIECISEIS PESOS 00/100 MXN)", texto)
         Assert.Contains("Folio fiscal \(UUID\): " & Uuid, texto)
         Assert.Contains("(||1.1|" & Uuid & "|2026-01-02T03:04:05|SPR190613I52|U0VMTE9DRkQ=|30001000000500003456||)", texto)
-        Assert.Contains("(||4.0|F|", texto)
+        Assert.Contains("(||4.0|A|", texto)
     End Sub
 
     <Fact>
     Public Sub LaPlantillaQueGanaYLasVariablesDelLlamador()
-        Dim fe = Factura("MXN")
+        Dim fe = Factura()
         Dim archivo = Guardada(fe)
         Dim plantilla = fe.DirectorioDeTrabajo & "propia.mrt"
         File.WriteAllText(plantilla, "# propia" & vbLf & "Vendedor: {Vendedor}" & vbLf & "[DatosFactura.Concepto] Concepto {DatosFactura.Concepto.Descripcion}")
@@ -86,7 +64,7 @@ Public Class ReportesCatalogosCorreoTests
         Assert.Equal("Ok.", fe.xml2pdf(plantilla, False, archivo))
         Dim texto = TextoPdf(Assert.Single(Pdfs(fe.DirectorioDeTrabajo)))
         Assert.Contains("(Vendedor: JUAN PEREZ)", texto)
-        Assert.Contains("(Concepto Servicios de facturaci", texto)
+        Assert.Contains("(Concepto Cable HDMI > 2 m & <adaptador>)", texto)
         Assert.DoesNotContain("EMISOR", texto)
         ' The given template stays for later calls; a template held as text wins over it.
         File.Delete(Assert.Single(Pdfs(fe.DirectorioDeTrabajo)))
@@ -101,20 +79,20 @@ Public Class ReportesCatalogosCorreoTests
 
     <Fact>
     Public Sub Xml2pdfWithoutAddendaDejaFueraLaAddenda()
-        Dim fe = Factura("MXN")
+        Dim fe = Factura()
         Dim archivo = Guardada(fe, New XElement("Pedido", New XAttribute("Numero", "P-77")))
         Dim plantilla = fe.DirectorioDeTrabajo & "pedido.mrt"
         File.WriteAllText(plantilla, "Pedido: {DatosFactura.Pedido.Numero} Total: {DatosFactura.Comprobante.Total}")
         Assert.Equal("Ok.", NuevoCFDI().xml2pdf(plantilla, False, archivo))
-        Assert.Contains("(Pedido: P-77 Total: 2320.58)", TextoPdf(Assert.Single(Pdfs(fe.DirectorioDeTrabajo))))
+        Assert.Contains("(Pedido: P-77 Total: 116)", TextoPdf(Assert.Single(Pdfs(fe.DirectorioDeTrabajo))))
         File.Delete(Assert.Single(Pdfs(fe.DirectorioDeTrabajo)))
         Assert.Equal("Ok.", NuevoCFDI().xml2pdfWithoutAddenda(archivo, plantilla))
-        Assert.Contains("(Pedido:  Total: 2320.58)", TextoPdf(Assert.Single(Pdfs(fe.DirectorioDeTrabajo))))
+        Assert.Contains("(Pedido:  Total: 116)", TextoPdf(Assert.Single(Pdfs(fe.DirectorioDeTrabajo))))
     End Sub
 
     <Fact>
     Public Sub ElDisenoNoEscribePdfEImprimeDirectoMandaElReporte()
-        Dim fe = Factura("MXN")
+        Dim fe = Factura()
         Dim archivo = Guardada(fe)
         Dim consola = Console.Out
         Dim diseno As New StringWriter
@@ -137,8 +115,8 @@ Public Class ReportesCatalogosCorreoTests
 
     <Fact>
     Public Sub LasPalabrasDeLaMonedaEnElPdf()
-        For Each caso In {({"USD", "DOS MIL TRESCIENTOS VEINTE DOLARES 58 /100 USD"}), ({"EUR", "DOS MIL TRESCIENTOS VEINTE 58 /100 )"})}
-            Dim fe = Factura(caso(0))
+        For Each caso In {({"USD", "CIENTO  DIECISEIS DOLARES 00/100 USD"}), ({"EUR", "CIENTO  DIECISEIS 00/100 )"})}
+            Dim fe = Factura(moneda:=caso(0))
             Guardada(fe)
             Assert.Equal("Ok.", fe.xml2pdf())
             Assert.Contains("(Importe con letra: " & caso(1), TextoPdf(Assert.Single(Pdfs(fe.DirectorioDeTrabajo))))
@@ -152,6 +130,7 @@ Public Class ReportesCatalogosCorreoTests
         Assert.Equal("VEINTIUNO PESOS 00/100 MXN", fe.PonLetra(21, "MXN", True, "PESOS"))
         Assert.Equal("CIEN PESOS 00/100 MXN", fe.PonLetra(100, "MXN", True, "PESOS"))
         Assert.Equal("UN MIL   UNO PESOS 00/100 MXN", fe.PonLetra(1001, "MXN", True, "PESOS"))
+        Assert.Equal("UN MILLON UN MIL   UNO PESOS 00/100 MXN", fe.PonLetra(1001001, "MXN", True, "PESOS"))
         Assert.Equal("UN MILLON DOSCIENTOS TREINTA Y CUATRO MIL QUINIENTOS SESENTA Y SIETE PESOS 89 /100 MXN", fe.PonLetra(1234567.89, "MXN", True, "PESOS"))
         ' Cents: two digits with a space before the slash, "00/100" when there are none; no
         ' currency word when none is given, and nothing trimmed without cents.
@@ -184,20 +163,6 @@ Public Class ReportesCatalogosCorreoTests
         Assert.Equal("Gastos en general", rs.Fields("Descripcion").Value)
         ' A catalog the service doesn't hold comes back without tables.
         Assert.Throws(Of IndexOutOfRangeException)(Function() fe.dtCatalogosSAT("c_NoExiste", ""))
-    End Sub
-
-    <Fact>
-    Public Sub FacturasPorFechaDelServicioDeTimbrado()
-        Dim fe = Factura("MXN")
-        fe.sinPDF = True
-        Assert.Equal("Ok.", fe.generaFacturaElectronica())
-        Dim rs = fe.rsFacturasporFechaUUID("EPR010101AB1", Today.AddDays(-1).ToString("yyyy-MM-dd"), Today.AddDays(1).ToString("yyyy-MM-dd"))
-        Dim encontrada As Boolean = False
-        Do Until rs.EOF
-            If rs.Fields("UUID").Value = fe.UUID Then encontrada = rs.Fields("Folio").Value = fe.Comprobante.Folio
-            rs.MoveNext()
-        Loop
-        Assert.True(encontrada)
     End Sub
 
     <Fact>

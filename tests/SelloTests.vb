@@ -4,35 +4,19 @@ Imports System.Security.Cryptography.X509Certificates
 ' Certificate, private key, original chain and seal (issue 3). The certificates and key in data/ were
 ' made for these tests with openssl: see data/README.
 Public Class SelloTests
-    Private Shared ReadOnly Salida As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c) & "/"
     Private Shared ReadOnly Datos As String = Salida & "data/"
     Private Const Clave As String = "12345678a"
 
-    Private Shared Function NuevoCFDI(certificado As String) As CFDI.CFDI40
-        Dim trabajo As String = Path.Combine(Path.GetTempPath(), "sello-" & Guid.NewGuid().ToString()) & "/"
-        Directory.CreateDirectory(trabajo)
-        Return New CFDI.CFDI40(Nothing, Datos & certificado, Datos & "prueba.key", Clave, trabajo, Salida)
-    End Function
-
-    Private Shared Function Factura(certificado As String) As CFDI.CFDI40
-        Dim cfdi As CFDI.CFDI40 = NuevoCFDI(certificado)
-        cfdi.datosComprobante("A", "15", New Date(2024, 5, 2, 10, 30, 0), "01", "", "MXN", 1, "ingreso", "01", "PUE", "06000")
-        cfdi.datosEmisor("EPR010101AB1", "EMPRESA DE PRUEBA", "601")
-        cfdi.datosReceptor("XAXX010101000", "PUBLICO EN GENERAL", "06000", "616", "S01")
-        cfdi.ConceptoNuevo("01010101", "P1", 2, "H87", "Pieza", "Producto & servicio", 50, 0, "01")
-        Return cfdi
-    End Function
-
     <Fact>
     Public Sub ElConstructorLeeElCertificadoEnElComprobante()
-        Dim cfdi As CFDI.CFDI40 = NuevoCFDI("prueba.cer")
+        Dim cfdi As CFDI.CFDI40 = NuevoCFDI()
         Assert.Equal("30001000000500003416", cfdi.Comprobante.NoCertificado)
         Assert.Equal(Convert.ToBase64String(File.ReadAllBytes(Datos & "prueba.cer")), cfdi.Comprobante.Certificado)
     End Sub
 
     <Fact>
     Public Sub ValidaCertificadoVigenteCaducadoYFaltante()
-        Dim cfdi As CFDI.CFDI40 = NuevoCFDI("prueba.cer")
+        Dim cfdi As CFDI.CFDI40 = NuevoCFDI()
         Assert.Equal("Ok.", cfdi.ValidaCertificado(Datos & "prueba.cer"))
         Assert.StartsWith("Error certificado caducado: ", cfdi.ValidaCertificado(Datos & "caducado.cer"))
         Assert.Equal(New Date(2021, 1, 1, 0, 0, 0, DateTimeKind.Utc), cfdi.llavePublica.FechaFinal.ToUniversalTime())
@@ -41,27 +25,32 @@ Public Class SelloTests
 
     <Fact>
     Public Sub PruebaPasswordCorrectoIncorrectoYSinArchivo()
-        Dim cfdi As CFDI.CFDI40 = NuevoCFDI("prueba.cer")
+        Dim cfdi As CFDI.CFDI40 = NuevoCFDI()
         Assert.Equal("Ok.", cfdi.pruebaPassword(Datos & "prueba.key", Clave))
         Assert.Equal("Password incorrecto", cfdi.pruebaPassword(Datos & "prueba.key", "otra-clave"))
         Assert.StartsWith("Error: ", cfdi.pruebaPassword(Datos & "no-existe.key", Clave))
     End Sub
 
+    ' The Comprobante's own taxes go as SAT's stylesheet gives them: each Retencion, its total, each
+    ' Traslado, its total. A concept's taxes stay in document order.
     <Fact>
     Public Sub CadenaOriginalDeUnaFacturaGuardada()
-        Dim cfdi As CFDI.CFDI40 = Factura("prueba.cer")
+        Dim cfdi As CFDI.CFDI40 = Factura()
+        cfdi.RetencionImpuesto(cfdi.Comprobante.Conceptos(0), 100, 10, "ISR", "Tasa", 0.1D)
+        cfdi.calculaImpuestosRetenidos()
         Assert.Equal("Ok.", cfdi.salvaComprobante(cfdi.DirectorioDeTrabajo & "factura.xml"))
         Dim cadena As String = cfdi.cadenaOriginal()
-        Assert.StartsWith("||4.0|A|15|2024-05-02T10:30:00|01|30001000000500003416|", cadena)
-        Assert.Contains("|06000|EPR010101AB1|EMPRESA DE PRUEBA|601|XAXX010101000|PUBLICO EN GENERAL|06000|616|S01" &
-                        "|01010101|P1|2|H87|Pieza|Producto & servicio|", cadena)
-        Assert.EndsWith("|01||", cadena)
-        Assert.Equal(cadena, File.ReadAllText(cfdi.ArchivoCadenaOriginal).Replace("&amp;", "&"))
+        Assert.Equal(String.Format("||4.0|A|{0}|{1}|03|30001000000500003416|100|MXN|0|I|01|PUE|06000", cfdi.Comprobante.Folio, cfdi.Comprobante.Fecha) &
+                     "|EPR010101AB1|EMPRESA DE PRUEBA|601|XAXX010101000|PUBLICO EN GENERAL|06000|616|S01" &
+                     "|01010101|P1|2|H87|Pieza|Cable HDMI > 2 m & <adaptador>|50.000000|100.000000|02" &
+                     "|100.000000|002|Tasa|0.16|16.000000|100.000000|001|Tasa|0.1|10.000000" &
+                     "|001|10.00|10.00|100.00|002|Tasa|0.160000|16.00|16.00||", cadena)
+        Assert.Equal(cadena, File.ReadAllText(cfdi.ArchivoCadenaOriginal).Replace("&lt;", "<").Replace("&gt;", ">").Replace("&amp;", "&"))
     End Sub
 
     <Fact>
     Public Sub CadenaOriginalLlevaComplementosPeroNoAddendaNiTimbre()
-        Dim cfdi As CFDI.CFDI40 = NuevoCFDI("prueba.cer")
+        Dim cfdi As CFDI.CFDI40 = NuevoCFDI()
         Dim archivo As String = cfdi.DirectorioDeTrabajo & "timbrada.xml"
         File.WriteAllText(archivo,
             "<cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/4"" xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" " &
@@ -77,7 +66,7 @@ Public Class SelloTests
 
     <Fact>
     Public Sub GeneraSelloFirmaLaCadenaConLaLlave()
-        Dim cfdi As CFDI.CFDI40 = Factura("prueba.cer")
+        Dim cfdi As CFDI.CFDI40 = Factura()
         Dim sello As String = cfdi.generaSello()
         Assert.Equal(sello, cfdi.Comprobante.Sello)
         Dim publica As RSACryptoServiceProvider = CType(New X509Certificate2(Datos & "prueba.cer").PublicKey.Key, RSACryptoServiceProvider)
@@ -85,14 +74,14 @@ Public Class SelloTests
 
         ' The sealed and saved invoice gives the same chain: Sello and Certificado are outside it.
         Assert.Equal("Ok.", cfdi.salvaComprobante(cfdi.DirectorioDeTrabajo & "sellada.xml"))
-        Dim otro As CFDI.CFDI40 = NuevoCFDI("prueba.cer")
+        Dim otro As CFDI.CFDI40 = NuevoCFDI()
         otro.restauraComprobante(cfdi.DirectorioDeTrabajo & "sellada.xml")
         Assert.Equal(cfdi.StringCadenaOriginal, otro.cadenaOriginal())
     End Sub
 
     <Fact>
     Public Sub GeneraSelloConCertificadoCaducadoDevuelveElError()
-        Dim cfdi As CFDI.CFDI40 = Factura("caducado.cer")
+        Dim cfdi As CFDI.CFDI40 = Factura(certificado:="caducado.cer")
         Assert.StartsWith("Error certificado caducado: ", cfdi.generaSello())
         Assert.Null(cfdi.Comprobante.Sello)
     End Sub

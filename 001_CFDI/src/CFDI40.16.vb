@@ -643,9 +643,9 @@ Partial Public Class CFDI40
             myXPathDoc.Close()
             writer.Close()
 
-            ' Every "&amp;" in the XSLT output becomes a literal "&". generaSello signs exactly
-            ' this string, so any change to this cleanup changes the seal.
-            Me.StringCadenaOriginal = System.IO.File.ReadAllText(Me.ArchivoCadenaOriginal, System.Text.Encoding.UTF8).Replace("&amp;", "&")
+            ' Every "&lt;", "&gt;" and "&amp;" in the XSLT output becomes a literal "<", ">" and "&".
+            ' generaSello signs exactly this string, so any change to this cleanup changes the seal.
+            Me.StringCadenaOriginal = System.IO.File.ReadAllText(Me.ArchivoCadenaOriginal, System.Text.Encoding.UTF8).Replace("&lt;", "<").Replace("&gt;", ">").Replace("&amp;", "&")
             Return Me.StringCadenaOriginal
         Catch ex As Exception
             Return String.Format("Error: Error al generar cadena original: {0}", ex.Message)

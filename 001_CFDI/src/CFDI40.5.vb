@@ -309,7 +309,6 @@ Partial Public Class CFDI40
         allowancecharge(0).monetaryAmountOrPercentage.rate = New detallistaAllowanceChargeMonetaryAmountOrPercentageRate
         allowancecharge(0).monetaryAmountOrPercentage.rate.base = detallistaAllowanceChargeMonetaryAmountOrPercentageRateBase.INVOICE_VALUE
         allowancecharge(0).monetaryAmountOrPercentage.rate.percentage = MAPpercentage
-        Detallistas.lineItem(size).allowanceCharge = allowancecharge
 
 
         'taxinformation

@@ -213,7 +213,6 @@ Public Class detallistaLineItem
     Public LogisticUnits As detallistaLineItemLogisticUnits
     Public palletInformation As detallistaLineItemPalletInformation
     <XmlArrayItem("lotNumber", IsNullable:=False)> Public extendedAttributes As detallistaLineItemLotNumber()
-    <XmlElement("allowanceCharge")> Public allowanceCharge As detallistaAllowanceCharge()
     <XmlElement("tradeItemTaxInformation")> Public tradeItemTaxInformation As detallistaLineItemTradeItemTaxInformation()
     Public totalLineAmount As detallistaLineItemTotalLineAmount
 

@@ -205,8 +205,8 @@ Partial Public Class CFDI40
         Dim CentenaMil As Long
         Dim CentenaMillon As String = ""
         Dim CentenaMillonLetra As String = ""
-        Dim CentenaMilLetra As Double
-        Dim CentenasMilLetra As Double
+        Dim CentenaMilLetra As Long
+        Dim CentenasMilLetra As Long
         Dim EntRedonda As Double
         Dim CC As String = ""
         Dim DC As String = ""

@@ -79,7 +79,7 @@ Imports System.Runtime.InteropServices
         Return fe.Comprobante.Conceptos.Length - 1
     End Function
 
-    Public Sub ConceptoNuevo2(ByVal ClabeProdServ As String, ByVal noIdentificacion As String, ByVal Cantidad As Double, ByVal claveUnidad As String, ByVal Unidad As String, ByVal Descripcion As String, ByVal valorUnitario As Double, ByVal descuento As Double, ByVal objetoImp As Double, Optional ByVal nIepsLitro As Double = 0)
+    Public Sub ConceptoNuevo2(ByVal ClabeProdServ As String, ByVal noIdentificacion As String, ByVal Cantidad As Double, ByVal claveUnidad As String, ByVal Unidad As String, ByVal Descripcion As String, ByVal valorUnitario As Double, ByVal descuento As Double, ByVal objetoImp As String, Optional ByVal nIepsLitro As Double = 0)
         Dim nConcepto As CFDI.ComprobanteConcepto
         nConcepto = fe.ConceptoNuevo(ClabeProdServ, noIdentificacion, Cantidad, claveUnidad, Unidad, Descripcion, valorUnitario, descuento, objetoImp, nIepsLitro)
     End Sub
@@ -450,7 +450,7 @@ Imports System.Runtime.InteropServices
         Return fe.CartaPorte.Mercancias.TransporteFerroviario.Carro.Length - 1
     End Function
 
-    Public Sub CartaPorteTransFerrCarroCont(ByVal Concepto As Integer, ByVal TipoContenedor As Integer, ByVal PesoContenedorVacio As Decimal, ByVal PesoNetoMercancia As Decimal)
+    Public Sub CartaPorteTransFerrCarroCont(ByVal Concepto As Integer, ByVal TipoContenedor As String, ByVal PesoContenedorVacio As Decimal, ByVal PesoNetoMercancia As Decimal)
         fe.CartaPorteTransFerrCarroCont(fe.CartaPorte.Mercancias.TransporteFerroviario.Carro(Concepto), TipoContenedor, PesoContenedorVacio, PesoNetoMercancia)
     End Sub
 
@@ -650,11 +650,10 @@ Imports System.Runtime.InteropServices
 #Region "Utilitaras Nuevas"
 
     Private Function strToByteArray(ByVal str As String) As Byte()
-        Dim encoding As New System.Text.ASCIIEncoding()
         If str = Nothing Then
             Return Nothing
         End If
-        Return encoding.GetBytes(str)
+        Return Convert.FromBase64String(str)
     End Function
 
     Public Sub SaveAsUTF8(ByVal sFile As String, ByVal sData As String)

@@ -110,7 +110,7 @@ Module PacService
         Dim r As Registro
         Select Case op
             Case "TimbreCFDI40"
-                Return timbra(a("xmlString"), v(a, "Ventas"))
+                Return timbra(a("xmlString"), v(a, "Ventas"), v(a, "Addenda"))
             Case "cancelaFactura"
                 r = registroDe(a("cfdiXML"))
                 If r Is Nothing Then Return fallo("El CFDI no tiene timbre o no fue timbrado aquí")
@@ -175,7 +175,7 @@ Module PacService
         Throw New InvalidOperationException("Operación no soportada: " & op)
     End Function
 
-    Function timbra(xmlString As String, ventas As String) As String
+    Function timbra(xmlString As String, ventas As String, addenda As String) As String
         Dim doc As New XmlDocument
         doc.PreserveWhitespace = True
         Try
@@ -222,6 +222,12 @@ Module PacService
             c.InsertBefore(complemento, c.Item("Addenda", CFDI))
         End If
         complemento.AppendChild(t)
+        ' The Addenda argument, when the invoice brings none, goes last, into cfdi:Addenda, outside the seal.
+        If addenda.Trim() <> "" And c.Item("Addenda", CFDI) Is Nothing Then
+            Dim a As New XmlDocument
+            a.LoadXml(addenda)
+            c.AppendChild(doc.CreateElement(c.Prefix, "Addenda", CFDI)).AppendChild(doc.ImportNode(a.DocumentElement, True))
+        End If
 
         Dim rfc As String = c.Item("Emisor", CFDI).GetAttribute("Rfc")
         Dim relacionado As XmlElement = doc.GetElementsByTagName("CfdiRelacionado", CFDI).Item(0)

@@ -38,8 +38,12 @@ Public Class DatosApp
         x = New System.Xml.Serialization.XmlSerializer(GetType(DatosApp))
         sr = New System.IO.StreamReader(sFile)
         Dim obj As DatosApp
-        obj = CType(x.Deserialize(sr), DatosApp)
-        sr.Close()
+        ' The file is closed also when it can't be read as a DatosApp.
+        Try
+            obj = CType(x.Deserialize(sr), DatosApp)
+        Finally
+            sr.Close()
+        End Try
         Return obj
     End Function
 

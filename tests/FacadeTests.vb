@@ -29,6 +29,7 @@ Public Class FacadeTests
         facade.creaPagos("2024-05-30T10:15:00", "03", "MXN", 1, 100, "", "", "", "", "", "", "01", "MIIBCv8=", "||cadena||", "")
         Dim pago As XElement = XElement.Parse(fe.pagosXML()).Elements().Last()
         Assert.Equal({"MIIBCv8=", Nothing}, {pago.@CertPago, pago.@SelloPago})
+        Assert.Equal("05", facade.strCero(5, 2))
     End Sub
 
 End Class

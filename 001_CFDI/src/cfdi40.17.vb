@@ -414,16 +414,15 @@ Partial Public Class CFDI40
                 If Round(NumDec * 100, 0) = 0 Then
                     Resultado = Trim(Resultado) & " " & Trim(strMoneda) & " " & "00/100" & " " & Trim(Leyenda)
                 Else
-                    ' strCero returns a number, so the two-digit padding comes from the "00"
-                    ' format: 5 cents gives "05 /100". Nonzero cents carry a space before the
-                    ' slash, while zero cents are written "00/100".
-                    Resultado = Trim(Resultado) & " " & Trim(strMoneda) & " " & Format(strCero(CLng(Round(NumDec * 100, 0)), 2), "00") & " /100" & " " & Trim(Leyenda)
+                    ' strCero gives the cents in two digits: 5 cents gives "05 /100". Nonzero
+                    ' cents carry a space before the slash, while zero cents are written "00/100".
+                    Resultado = Trim(Resultado) & " " & Trim(strMoneda) & " " & strCero(CLng(Round(NumDec * 100, 0)), 2) & " /100" & " " & Trim(Leyenda)
                 End If
             Else
                 If Round(NumDec * 100, 0) = 0 Then
                     Resultado = Trim(Resultado) & " " & "00/100" & " " & Trim(Leyenda)
                 Else
-                    Resultado = Trim(Resultado) & " " & Format(strCero(CLng(Round(NumDec * 100, 0)), 2), "00") & " /100" & " " & Trim(Leyenda)
+                    Resultado = Trim(Resultado) & " " & strCero(CLng(Round(NumDec * 100, 0)), 2) & " /100" & " " & Trim(Leyenda)
                 End If
             End If
         End If
@@ -563,14 +562,13 @@ Partial Public Class CFDI40
         End If
     End Function
     ''' <summary>
-    ''' The result is a number, so the leading zero built for values under 10 is not kept: 5 gives
-    ''' 5.
+    ''' The result is text, so the leading zero built for values under 10 is kept: 5 gives "05".
     ''' </summary>
-    Public Function strCero(ByVal nNumero As Long, ByVal nCeros As Integer) As Long
+    Public Function strCero(ByVal nNumero As Long, ByVal nCeros As Integer) As String
         If nNumero < 10 Then
-            Return CLng(String.Format("0{0}", nNumero))
+            Return String.Format("0{0}", nNumero)
         Else
-            Return CLng(nNumero.ToString)
+            Return nNumero.ToString
         End If
     End Function
     ''' <summary>

@@ -600,7 +600,7 @@ Imports System.Runtime.InteropServices
         Return fe.clEmpty(sData)
     End Function
 
-    Public Function strCero(ByVal nNumero As Long, ByVal nCeros As Integer) As Long
+    Public Function strCero(ByVal nNumero As Long, ByVal nCeros As Integer) As String
         Return fe.strCero(nNumero, nCeros)
     End Function
 

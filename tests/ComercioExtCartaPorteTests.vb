@@ -85,6 +85,8 @@ Public Class ComercioExtCartaPorteTests
         fe.CartaPorteDomicilio(origen, "Reforma", "100", "", "", "", "", "039", "NLE", "MEX", "64000")
         Dim destino = fe.CartaPorteUbicaciones("Destino", "DE000001", "URE180429TM6", "Cliente", "", "", "", "", "", Salida.AddHours(5), "", 120.5D)
         fe.CartaPorteDomicilio(destino, "Juarez", "5", "", "", "", "", "039", "JAL", "MEX", "44100")
+        ' A new origin without distance keeps the total of the locations before it.
+        fe.CartaPorteUbicaciones("Origen", "OR000002", "URE180429TM6", "Cliente", "", "", "", "", "", Salida.AddHours(6), "", 0)
         fe.CartaPorteMercancias("KGM", 0, 0, "")
         For Each peso In {100D, 50.5D}
             fe.CartaPorteMercanciaCantTrans(Mercancia(fe, peso, "", 0), 2, "OR000001", "DE000001", 0)
@@ -185,9 +187,9 @@ Public Class ComercioExtCartaPorteTests
         Dim cp = Fragmento(fe.CartaPorteXML())
         Assert.False(cp.HasAttribute("TotalDistRec"))
         Assert.Equal("TipoUbicacion=Origen,RFCRemitenteDestinatario=EKU9003173C9,FechaHoraSalidaLlegada=2024-01-15T08:00:00,TipoEstacion=01", String.Join(",", cp.SelectSingleNode("c:Ubicaciones/c:Ubicacion", ns).Attributes.Cast(Of XmlAttribute)().Select(Function(a) a.Name & "=" & a.Value)))
-        ' Adding goods drops PesoNetoTotal and CargoPorTasacion set before.
+        ' Adding goods keeps PesoNetoTotal and CargoPorTasacion set before.
         Dim merc = CType(cp.SelectSingleNode("c:Mercancias", ns), XmlElement)
-        Assert.Equal("PesoBrutoTotal,UnidadPeso,NumTotalMercancias,LogisticaInversaRecoleccionDevolucion", String.Join(",", merc.Attributes.Cast(Of XmlAttribute)().Select(Function(a) a.Name)))
+        Assert.Equal("PesoBrutoTotal,UnidadPeso,PesoNetoTotal,NumTotalMercancias,CargoPorTasacion,LogisticaInversaRecoleccionDevolucion", String.Join(",", merc.Attributes.Cast(Of XmlAttribute)().Select(Function(a) a.Name)))
         Dim m = merc.SelectNodes("c:Mercancia", ns)
         Assert.Equal("Sí||05", m(0).Attributes("MaterialPeligroso").Value & "|" & CType(m(0), XmlElement).GetAttribute("ValorMercancia") & "|" & m(0).SelectSingleNode("c:CantidadTransporta/@CvesTransporte", ns).Value)
         Assert.Equal("No|250|", m(1).Attributes("MaterialPeligroso").Value & "|" & CType(m(1), XmlElement).GetAttribute("ValorMercancia") & "|" & CType(m(1).FirstChild, XmlElement).GetAttribute("CvesTransporte"))
@@ -195,7 +197,7 @@ Public Class ComercioExtCartaPorteTests
     End Sub
 
     <Fact>
-    Public Sub AereoYFerroviarioSumanElPesoEnKgSobreElTotal()
+    Public Sub AereoYFerroviarioSumanElPesoEnKgDeLasMercancias()
         Dim fe As New CFDI.CFDI40()
         fe.CreaCartaPorte("id", "No", "", "", "", "", "", "", "")
         fe.CartaPorteMercancias("KGM", 0, 0, "")
@@ -207,11 +209,14 @@ Public Class ComercioExtCartaPorteTests
         fe.CartaPorteTransFerrDerecho("CDP001", 100)
         fe.CartaPorteTransFerrCarroCont(fe.CartaPorteTransFerrCarro("TC01", "MC-1", "G-1", 20), "TC02", 2000, 18000)
         Dim merc = Fragmento(fe.CartaPorteXML()).SelectSingleNode("*[local-name()='Mercancias']")
-        Assert.Equal("30", merc.Attributes("PesoBrutoTotal").Value)
+        Assert.Equal("15", merc.Attributes("PesoBrutoTotal").Value)
         Assert.Equal("Mercancia,Mercancia,TransporteAereo,TransporteFerroviario", Hijos(merc))
         Assert.False(CType(merc.ChildNodes(2), XmlElement).HasAttribute("ResidenciaFiscalEmbarc"))
         Dim fer = merc.LastChild
         Assert.Equal("DerechosDePaso,Carro", Hijos(fer))
         Assert.Equal("TC02|18000", fer.LastChild.FirstChild.Attributes("TipoContenedor").Value & "|" & fer.LastChild.FirstChild.Attributes("PesoNetoMercancia").Value)
+        ' Each call sums the goods again from zero.
+        fe.CartaPorteTransAereo("TPTA01", "P-1", "", "", "", "G-1", "", "CT001", "", "", "", "")
+        Assert.Equal("15", Fragmento(fe.CartaPorteXML()).SelectSingleNode("*[local-name()='Mercancias']/@PesoBrutoTotal").Value)
     End Sub
 End Class

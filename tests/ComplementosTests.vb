@@ -151,7 +151,12 @@ Public Class ComplementosTests
         Dim iedu As XNamespace = "http://www.sat.gob.mx/iedu"
         Assert.Equal("Ok.", fe.IEDU(fe.Comprobante.Conceptos(0), "Alumno Uno", "AAAA010101HDFAAA01", "Profesionaltécnico", "RVOE-1", "XAXX010101000"))
 
+        ' An IEPS credit on another concept gets its own schema location.
+        Dim aieps As New XmlDocument()
+        aieps.LoadXml("<aieps:acreditamientoIEPS xmlns:aieps=""http://www.sat.gob.mx/acreditamiento"" Version=""1.0"" TAR=""AAA""/>")
+        fe.ConceptoNuevo("15101505", "", 1, "LTR", "", "Diesel", 20, 0, "02").ComplementoConcepto = New CFDI.ComprobanteConceptoComplementoConcepto With {.Any = {aieps.DocumentElement}}
         Dim inst = Guarda(fe, Nothing, iedu, "instEducativas", "http://www.sat.gob.mx/sitio_internet/cfd/iedu/iedu.xsd")
+        Lee(fe, "http://www.sat.gob.mx/acreditamiento", "acreditamientoIEPS", "http://www.sat.gob.mx/sitio_internet/cfd/acreditamiento/AcreditamientoIEPS10.xsd")
         Assert.Equal(cfdi + "ComplementoConcepto", inst.Parent.Name)
         Assert.Equal("Profesional técnico", inst.@nivelEducativo)
         Assert.Equal("AAAA010101HDFAAA01", inst.@CURP)

@@ -65,6 +65,19 @@ Public Class ComprobanteTests
         Dim fe = Factura()
         Assert.Equal("Ok.", fe.salvaComprobante(fe.DirectorioDeTrabajo & "otra.xml"))
         Assert.True(File.Exists(fe.DirectorioDeTrabajo & "otra.xml"))
+        ' Each save by Rfc, Serie and Folio reads back the file it wrote. One that fails before
+        ' serializing leaves the file as it was.
+        Assert.Equal("Ok.", fe.salvaComprobante())
+        fe.Comprobante.Folio = "F2"
+        Assert.Equal("Ok.", fe.salvaComprobante())
+        Assert.Equal(fe.DirectorioDeTrabajo & "CFDI-EPR010101AB1-A-F2.xml", fe.xmlMain)
+        Assert.Contains("Folio=""F2""", fe.ComprobanteXML)
+        Dim guardado As String = File.ReadAllText(fe.xmlMain)
+        Dim conceptos = fe.Comprobante.Conceptos
+        fe.Comprobante.Conceptos = Nothing
+        Assert.StartsWith("Error: ", fe.salvaComprobante())
+        Assert.Equal(guardado, File.ReadAllText(fe.xmlMain))
+        fe.Comprobante.Conceptos = conceptos
         Assert.Equal("Ok.", fe.salvaComprobanteString())
         Assert.StartsWith("<?xml version=""1.0"" encoding=""utf-8""?>", fe.ComprobanteXML)
         Dim leida As New CFDI.CFDI40()
@@ -86,6 +99,8 @@ Public Class ComprobanteTests
             tfd.SetAttribute(kv(0), kv(1))
         Next
         comp.AppendChild(tfd)
+        ' Another complement after the stamp leaves the stamp's chain as found.
+        comp.AppendChild(doc.CreateElement("leyendasFisc", "LeyendasFiscales", "http://www.sat.gob.mx/leyendasFiscales"))
         doc.DocumentElement.InsertAfter(comp, doc.DocumentElement.LastChild)
         doc.Save(fe.xmlMain)
 
@@ -97,6 +112,7 @@ Public Class ComprobanteTests
         Assert.Equal("abc", leida.SelloCFD)
         Assert.Equal("30001000000500003456", leida.NoCertificadoSAT)
         Assert.Equal("def", leida.SelloSAT)
+        Assert.Equal("||1.1|6F3B9C1E-0000-4000-8000-000000000001|2026-12-01T14:31:00|SPR190613I52|abc|30001000000500003456||", leida.cadenaOriginalTimbre())
         Dim otra As New CFDI.CFDI40()
         Assert.Equal("Ok.", otra.restauraString(File.ReadAllText(fe.xmlMain)))
         Assert.Equal(leida.UUID, otra.UUID)
@@ -121,6 +137,21 @@ Public Class ComprobanteTests
         Assert.Equal(3.47D, fe.Comprobante.Impuestos.TotalImpuestosTrasladados)
         Assert.Equal(2.35D, fe.Round(2.345D, 2))
         Assert.Equal(-2.35D, fe.Round(-2.345D, 2))
+    End Sub
+
+    ' A per-litre IEPS counts in the SubTotal as in the concept's Importe; a per-unit IEPS (Cuota)
+    ' keeps the document's transferred total when an exempt entry follows it.
+    <Fact>
+    Public Sub IepsPorLitroYPorCuotaCuentanEnLosTotales()
+        Dim fe As New CFDI.CFDI40()
+        fe.datosComprobante("", "1", Now, "01", "", "MXN", 1, "ingreso", "01", "PUE", "06700")
+        Dim c = fe.ConceptoNuevo("15101505", "", 3, "LTR", "", "Diesel", 10, 0, "02", 0.5D)
+        Assert.Equal(31.5D, c.Importe)
+        Assert.Equal(31.5D, fe.Comprobante.SubTotal)
+        fe.Traslados(30, "IEPS", "Cuota", 0.5D, 1.5D)
+        fe.TrasladoExento(10)
+        Assert.True(fe.Comprobante.Impuestos.TotalImpuestosTrasladadosSpecified)
+        Assert.Equal(1.5D, fe.Comprobante.Impuestos.TotalImpuestosTrasladados)
     End Sub
 
     <Fact>
@@ -151,5 +182,9 @@ Public Class ComprobanteTests
         Assert.Equal(CFDI.c_ObjetoImp.Item02, c.ObjetoImp)
         Assert.True(c.DescuentoSpecified)
         Assert.Equal(20D, c.Descuento)
+
+        ' Any other currency of the catalog is kept.
+        fe.datosComprobante("", "1", Now, "03", "Contado", "CAD", 13.1D, "ingreso", "01", "PUE", "06700")
+        Assert.Equal(CFDI.c_Moneda.CAD, fe.Comprobante.Moneda)
     End Sub
 End Class

@@ -62,6 +62,21 @@ Public Class NominaPagosTests
         Assert.Equal({"002", "0.01", "10.00"}, {o.@TipoOtroPago, o.@Importe, o.Element(nom + "SubsidioAlEmpleo").@SubsidioCausado})
     End Sub
 
+    ' Severance and retirement totals stay written, and out of TotalSueldos, when an ordinary line
+    ' follows them; a receiver without a contract type is refused.
+    <Fact>
+    Public Sub SeparacionYJubilacionSeguidasDeUnaPercepcionOrdinaria()
+        Dim fe As CFDI.CFDI40 = Factura("nomina")
+        fe.creaNomina("Nomina ordinaria", New Date(2024, 5, 31), New Date(2024, 5, 16), New Date(2024, 5, 31), 15)
+        fe.nominaPercepcion("023", "Indemnizacion", 300, 0, "023", 300, 0, 0, 0, 0, 300, 5, 9000)
+        fe.nominaPercepcion("039", "Pension", 1500, 0, "039", 0, 1500, 1500, 0, 0, 0, 0, 0)
+        fe.nominaPercepcion("001", "Sueldo", 0, 1000, "001", 0, 0, 0, 0, 0, 0, 0, 0)
+        Dim p As XElement = XElement.Parse(fe.nominaXML()).Element(nom + "Percepciones")
+        Assert.Equal({"1000.00", "300.00", "1500.00"}, {p.@TotalSueldos, p.@TotalSeparacionIndemnizacion, p.@TotalJubilacionPensionRetiro})
+        Assert.Throws(Of NullReferenceException)(Sub() fe.nominaReceptor("XOJI740919MDFDMN02", "", New Date(2015, 1, 1), "P487W", Nothing, False, True, False, "01",
+                                                                         "02", "120", "", "", False, 1, "04", False, "002", "", False, 500, False, 520, "JAL"))
+    End Sub
+
     <Fact>
     Public Sub ReciboDePagoSeGuardaConDocumentoImpuestosYTotales()
         Dim fe As CFDI.CFDI40 = Factura("pago", "XXX")
@@ -145,5 +160,10 @@ Public Class NominaPagosTests
         Assert.Equal({Nothing, "", Nothing}, {d.@Serie, d.@Folio, d.@EquivalenciaDR})
         Dim t As XElement = d.Element(pag + "ImpuestosDR").Element(pag + "TrasladosDR").Element(pag + "TrasladoDR")
         Assert.Equal({"Exento", Nothing, Nothing}, {t.@TipoFactorDR, t.@TasaOCuotaDR, t.@ImporteDR})
+
+        ' Any other currency of the catalog is kept for the payment and the paid document.
+        Dim p3 As CFDI.PagosPago = fe.creaPagos("2024-05-31T09:00:00", "03", "CAD", 13.1D, 20, "", "", "", "", "", "")
+        Dim d3 As CFDI.PagosPagoDoctoRelacionado = fe.creaDoctoRelacionado(p3, "5FB2822E-396D-4725-8521-CDC4BDD20CCF", "", "", "cad", 0, 3, 20, 20, 0, "01")
+        Assert.Equal({"CAD", "CAD"}, {p3.MonedaP.ToString(), d3.MonedaDR.ToString()})
     End Sub
 End Class

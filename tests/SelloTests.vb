@@ -72,6 +72,12 @@ Public Class SelloTests
         Dim publica As RSACryptoServiceProvider = CType(New X509Certificate2(Datos & "prueba.cer").PublicKey.Key, RSACryptoServiceProvider)
         Assert.True(publica.VerifyData(Text.Encoding.UTF8.GetBytes(cfdi.StringCadenaOriginal), "SHA256", Convert.FromBase64String(sello)))
 
+        ' Sealing again after a change signs the new chain.
+        cfdi.Comprobante.Receptor.Nombre = "OTRO RECEPTOR"
+        sello = cfdi.generaSello()
+        Assert.Contains("|OTRO RECEPTOR|", cfdi.StringCadenaOriginal)
+        Assert.True(publica.VerifyData(Text.Encoding.UTF8.GetBytes(cfdi.StringCadenaOriginal), "SHA256", Convert.FromBase64String(sello)))
+
         ' The sealed and saved invoice gives the same chain: Sello and Certificado are outside it.
         Assert.Equal("Ok.", cfdi.salvaComprobante(cfdi.DirectorioDeTrabajo & "sellada.xml"))
         Dim otro As CFDI.CFDI40 = NuevoCFDI()

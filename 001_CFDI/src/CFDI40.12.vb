@@ -281,6 +281,7 @@ Partial Public Class CFDI40
             Case "MXN" : pagos.Pago(NumPagos).MonedaP = c_Moneda.MXN 'Pesos mexicanos
             Case "USD" : pagos.Pago(NumPagos).MonedaP = c_Moneda.USD 'Dolares
             Case "EUR" : pagos.Pago(NumPagos).MonedaP = c_Moneda.EUR 'Euros
+            Case Else : pagos.Pago(NumPagos).MonedaP = CType([Enum].Parse(GetType(c_Moneda), MonedaP.Trim.ToUpper), c_Moneda) 'Otras monedas del catalogo
         End Select
 
         'Solo se incluye en caso de que aplique
@@ -375,6 +376,7 @@ Partial Public Class CFDI40
             Case "MXN", "MN" : Concepto.DoctoRelacionado(NumDocRela).MonedaDR = c_Moneda.MXN 'Pesos mexicanos
             Case "USD" : Concepto.DoctoRelacionado(NumDocRela).MonedaDR = c_Moneda.USD 'Dolares
             Case "EUR" : Concepto.DoctoRelacionado(NumDocRela).MonedaDR = c_Moneda.EUR 'Euros
+            Case Else : Concepto.DoctoRelacionado(NumDocRela).MonedaDR = CType([Enum].Parse(GetType(c_Moneda), MonedaDR.Trim.ToUpper), c_Moneda) 'Otras monedas del catalogo
         End Select
 
         'EquivalenciaDR = XX//..//YY, depende de la MonedaDR = XXX

@@ -309,9 +309,10 @@ Partial Public Class CFDI40
                 End Select
             End If
         End If
-        ' Customs entry and exit fields are dropped for domestic transport.
+        ' The customs regime and the entry and exit fields are dropped for domestic transport.
         If TranspInternac.ToLower = "no" Then
             Me.CartaPorte.TranspInternac = CartaPorte20.CartaPorteTranspInternac.No
+            Me.CartaPorte.RegimenAduaneroSpecified = False
             Me.CartaPorte.EntradaSalidaMercSpecified = False
             Me.CartaPorte.ViaEntradaSalidaSpecified = False
         End If
@@ -415,14 +416,15 @@ Partial Public Class CFDI40
             Me.CartaPorte.Ubicaciones(Ind).TipoEstacionSpecified = False
         End If
         ' Each positive distance is added to TotalDistRec, so the total grows by the same amount
-        ' each time this is called. Zero or negative distances are not added.
+        ' each time this is called. Zero or negative distances are not added, and TotalDistRec stays
+        ' written while earlier locations have added to it.
         If DistanciaRecorrida > 0 Then
             Me.CartaPorte.TotalDistRecSpecified = True
             Me.CartaPorte.Ubicaciones(Ind).DistanciaRecorridaSpecified = True
             Me.CartaPorte.Ubicaciones(Ind).DistanciaRecorrida = DistanciaRecorrida
             Me.CartaPorte.TotalDistRec += Me.CartaPorte.Ubicaciones(Ind).DistanciaRecorrida
         Else
-            Me.CartaPorte.TotalDistRecSpecified = False
+            Me.CartaPorte.TotalDistRecSpecified = Me.CartaPorte.TotalDistRec > 0
             Me.CartaPorte.Ubicaciones(Ind).DistanciaRecorridaSpecified = False
         End If
         Return Me.CartaPorte.Ubicaciones(Ind)

@@ -173,11 +173,10 @@ Partial Public Class CFDI40
 
         If Not String.IsNullOrEmpty(DescripcionMateria) Then Me.CartaPorte.Mercancias.Mercancia(Len).DescripcionMateria = DescripcionMateria
 
-        ' Adding a goods item clears both Specified flags, so PesoNetoTotal and CargoPorTasacion
-        ' set earlier by CartaPorteMercancias drop out. Call that method again after the last item
-        ' if those values must stay.
-        Me.CartaPorte.Mercancias.PesoNetoTotalSpecified = False
-        Me.CartaPorte.Mercancias.CargoPorTasacionSpecified = False
+        ' Adding a goods item keeps PesoNetoTotal and CargoPorTasacion set earlier by
+        ' CartaPorteMercancias: each is written while it is above zero.
+        Me.CartaPorte.Mercancias.PesoNetoTotalSpecified = Me.CartaPorte.Mercancias.PesoNetoTotal > 0
+        Me.CartaPorte.Mercancias.CargoPorTasacionSpecified = Me.CartaPorte.Mercancias.CargoPorTasacion > 0
 
         ' Rises by one for each item added here. It matches the array length only while every item
         ' comes through this method.
@@ -279,9 +278,10 @@ Partial Public Class CFDI40
         Me.CartaPorte.Mercancias.Autotransporte.PermSCT = Ad(PermSCT)
         Me.CartaPorte.Mercancias.Autotransporte.NumPermisoSCT = Ad(NumPermisoSCT)
 
-        ' Sums PesoEnKg of the items added so far onto the existing PesoBrutoTotal. For example,
-        ' items of 120.5 and 30 kg raise a total of 0 to 150.5. Items added after this call are
-        ' not counted.
+        ' PesoBrutoTotal becomes the sum of PesoEnKg of the items added so far. For example, items
+        ' of 120.5 and 30 kg give 150.5, however often this is called. Items added after this call
+        ' are not counted.
+        Me.CartaPorte.Mercancias.PesoBrutoTotal = 0
         If Not Me.CartaPorte.Mercancias.Mercancia Is Nothing Then
             For Fila = 0 To Me.CartaPorte.Mercancias.Mercancia.Length - 1
                 Me.CartaPorte.Mercancias.PesoBrutoTotal += Me.CartaPorte.Mercancias.Mercancia(Fila).PesoEnKg
@@ -312,7 +312,7 @@ Partial Public Class CFDI40
         If Not String.IsNullOrEmpty(PolizaMedAmbiente) Then Me.CartaPorte.Mercancias.Autotransporte.Seguros.PolizaMedAmbiente = PolizaMedAmbiente
         If Not String.IsNullOrEmpty(AseguraCarga) Then Me.CartaPorte.Mercancias.Autotransporte.Seguros.AseguraCarga = AseguraCarga
         If Not String.IsNullOrEmpty(PolizaCarga) Then Me.CartaPorte.Mercancias.Autotransporte.Seguros.PolizaCarga = PolizaCarga
-        If Not String.IsNullOrEmpty(PrimaSeguro) Then
+        If PrimaSeguro > 0 Then
             Me.CartaPorte.Mercancias.Autotransporte.Seguros.PrimaSeguroSpecified = True
             Me.CartaPorte.Mercancias.Autotransporte.Seguros.PrimaSeguro = PrimaSeguro
         Else
@@ -395,9 +395,9 @@ Partial Public Class CFDI40
         If Not String.IsNullOrEmpty(NumConocEmbarc) Then Me.CartaPorte.Mercancias.TransporteMaritimo.NumConocEmbarc = NumConocEmbarc
         If Not String.IsNullOrEmpty(PermisoTempNavegacion) Then Me.CartaPorte.Mercancias.TransporteMaritimo.PermisoTempNavegacion = PermisoTempNavegacion
 
-        ' The gross weights are added onto whatever PesoBrutoTotal already holds, so only items
-        ' added before this call are counted. For example, items with PesoBruto 500 and 250.5
-        ' raise a total of 0 to 750.5.
+        ' PesoBrutoTotal becomes the sum of the gross weights of the items added before this call.
+        ' For example, items with PesoBruto 500 and 250.5 give 750.5.
+        Me.CartaPorte.Mercancias.PesoBrutoTotal = 0
         If Not Me.CartaPorte.Mercancias.Mercancia Is Nothing Then
             Dim Fila As Integer = 0
             Do Until Fila > Me.CartaPorte.Mercancias.Mercancia.Length - 1

@@ -97,9 +97,9 @@ Partial Public Class CFDI40
 
         If Not String.IsNullOrEmpty(NombreEmbarcador) Then CartaPorte.Mercancias.TransporteAereo.NombreEmbarcador = NombreEmbarcador
 
-        ' The weights are added on top of the current PesoBrutoTotal, which is not reset first.
-        ' Example: with a total of 0 and goods of 10 and 5 kg, one call gives 15. A second call,
-        ' or calling both the air and rail methods, gives 30.
+        ' PesoBrutoTotal becomes the sum of the goods' weights. Example: goods of 10 and 5 kg give
+        ' 15, also on a second call or after the rail method.
+        CartaPorte.Mercancias.PesoBrutoTotal = 0
         If CartaPorte.Mercancias.Mercancia IsNot Nothing Then
             For i As Integer = 0 To CartaPorte.Mercancias.Mercancia.Length - 1
                 CartaPorte.Mercancias.PesoBrutoTotal = Val2(CartaPorte.Mercancias.PesoBrutoTotal + CartaPorte.Mercancias.Mercancia(i).PesoEnKg)
@@ -125,8 +125,8 @@ Partial Public Class CFDI40
         If Not String.IsNullOrEmpty(NombreAseg) Then CartaPorte.Mercancias.TransporteFerroviario.NombreAseg = NombreAseg
         If Not String.IsNullOrEmpty(NumPolizaSeguro) Then CartaPorte.Mercancias.TransporteFerroviario.NumPolizaSeguro = NumPolizaSeguro
 
-        ' Same accumulation as the air method: PesoBrutoTotal is not cleared, so each call adds
-        ' every Mercancia weight again.
+        ' Same sum as the air method: PesoBrutoTotal starts again from zero on each call.
+        CartaPorte.Mercancias.PesoBrutoTotal = 0
         If CartaPorte.Mercancias.Mercancia IsNot Nothing Then
             For i As Integer = 0 To CartaPorte.Mercancias.Mercancia.Length - 1
                 CartaPorte.Mercancias.PesoBrutoTotal = Val2(CartaPorte.Mercancias.PesoBrutoTotal + CartaPorte.Mercancias.Mercancia(i).PesoEnKg)
@@ -338,12 +338,9 @@ Partial Public Class CFDI40
             ' Example: Serie "A" and Folio "15" give CFDI-<Rfc>-A-15.xml. A Nothing Serie formats
             ' as empty and gives CFDI-<Rfc>--15.xml.
             Dim nombreXML As String = String.Format("{0}CFDI-{1}-{2}-{3}.xml", DirectorioDeTrabajo, Comprobante.Emisor.Rfc, Comprobante.Serie, Comprobante.Folio)
-            ' xmlMain is set only when it is still empty, so later saves keep the first name even
-            ' if Serie or Folio change.
-            If String.IsNullOrEmpty(xmlMain) Then xmlMain = nombreXML
-            ' The file is opened, and truncated if it already exists, before the namespace
-            ' adjustments run. An error below can therefore leave it empty.
-            Dim file As System.IO.StreamWriter = New System.IO.StreamWriter(nombreXML)
+            ' Each save points xmlMain at the file it writes, so a new Serie or Folio gives a new
+            ' file that later steps read.
+            xmlMain = nombreXML
             Dim s1 As New System.Xml.Serialization.XmlSerializer(GetType(Comprobante))
 
             'ajustes para poner los schemaLocation
@@ -488,7 +485,7 @@ Partial Public Class CFDI40
                                 If Me.Comprobante.xsiSchemaLocation.IndexOf("acreditamiento") < 0 Then
                                     Comprobante.xmlns.Add("aieps", "http://www.sat.gob.mx/acreditamiento")
                                     Comprobante.xsiSchemaLocation +=
-                     " http://www.sat.gob.mx/sitio_internet/cfd/terceros/terceros11.xsd"
+                     " http://www.sat.gob.mx/acreditamiento http://www.sat.gob.mx/sitio_internet/cfd/acreditamiento/AcreditamientoIEPS10.xsd"
                                 End If
                             End If
                             ' The check is a substring match on "terceros", so any earlier schema
@@ -504,17 +501,17 @@ Partial Public Class CFDI40
                     End If
                 Next
             Catch ex As Exception
-                ' Returns before serializing, so the file opened above keeps whatever was written
-                ' to it so far.
+                ' Returns before the file is opened, so an earlier file of that name stays as it
+                ' was.
                 Return "Error: " & ex.ToString
             End Try
 
-            ' Serializa el XML al archivo
-            s1.Serialize(file, Comprobante)
-            ' Close has to come before the read-back below, so the buffered output is flushed to
-            ' disk first.
-            file.Close()
-            file.Dispose()
+            ' Serializa el XML al archivo. The file is opened, and truncated if it already exists,
+            ' only now; it is closed, and its buffered output flushed, before the read-back below,
+            ' also when serializing fails.
+            Using file As New System.IO.StreamWriter(nombreXML)
+                s1.Serialize(file, Comprobante)
+            End Using
 
             ' The saved document is read back as UTF-8 into ComprobanteXML. That value is only
             ' refreshed when the whole save succeeds.

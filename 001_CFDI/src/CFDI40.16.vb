@@ -48,14 +48,13 @@ Partial Public Class CFDI40
 
         Try
 
-            ' cadenaOriginal runs only while no chain file name is set. A later call reuses the
-            ' StringCadenaOriginal already held. Errors come back as text and are detected by the
-            ' substring "Error".
-            If Me.ArchivoCadenaOriginal = Nothing Then
-                Dim lError As String = Me.cadenaOriginal
-                If lError.IndexOf("Error") >= 0 Then
-                    Return lError
-                End If
+            ' Every call saves the Comprobante as it stands and makes its chain again, so a later
+            ' seal never signs an earlier chain or the stamp's. Errors come back as text and are
+            ' detected by the substring "Error".
+            Dim lError As String = Me.salvaComprobante()
+            If lError = "Ok." Then lError = Me.cadenaOriginal
+            If lError.IndexOf("Error") >= 0 Then
+                Return lError
             End If
 
             If Me.Comprobante IsNot Nothing Then
@@ -316,12 +315,12 @@ Partial Public Class CFDI40
                 Me.formato.AddVariable("Saldo", saldo.ToString())
 
                 If EditFormat = True Then
-                    Me.formato.DesignReport()
+                    response = Me.formato.DesignReport()
                 Else
-                    Me.formato.ExportToPDF(xmlFile.ToUpper.Replace(".XML", ".PDF"))
+                    response = Me.formato.ExportToPDF(xmlFile.ToUpper.Replace(".XML", ".PDF"))
                 End If
 
-                Return "Ok."
+                Return response
 
             Catch ex As Exception
                 If ex.InnerException IsNot Nothing Then
@@ -364,8 +363,7 @@ Partial Public Class CFDI40
             End If
             Me.Comprobante.Addenda.Any(Me.Comprobante.Addenda.Any.Length - 1) = xml.DocumentElement
 
-            salvaComprobante(sFile)
-            Return "Ok."
+            Return salvaComprobante(sFile)
 
         Catch ex As Exception
             Return ex.Message
@@ -578,11 +576,11 @@ Partial Public Class CFDI40
                     End If
                     If Not Me.sinPDF Then
                         Try
-                            ' A failed save is ignored. restauraComprobante then reads whatever is
-                            ' already at xmlMain.
+                            ' A failed save ends here with its error: the stamped XML stays in
+                            ' ComprobanteXML, and no PDF is made from the unstamped file.
                             SaveAsUTF8(xmlMain, xRes)
                         Catch ex As Exception
-
+                            Return "Error: " & ex.Message
                         End Try
                         restauraComprobante(xmlMain)
 
@@ -630,18 +628,15 @@ Partial Public Class CFDI40
             ' fetched.
             mySettings.ProhibitDtd = False
             mySettings.XmlResolver = Nothing
-            Dim myXPathDoc As XmlReader = XmlReader.Create(Me.xmlMain, mySettings)
+            ' Both files are closed when the block ends, also when the transform fails.
+            Using myXPathDoc As XmlReader = XmlReader.Create(Me.xmlMain, mySettings), writer As New System.Xml.XmlTextWriter(Me.ArchivoCadenaOriginal, System.Text.Encoding.UTF8)
 
-            Dim writer As New System.Xml.XmlTextWriter(Me.ArchivoCadenaOriginal, System.Text.Encoding.UTF8)
+                ' Only Version "4.0" loads a stylesheet. For any other version, Transform throws on
+                ' the unloaded transform, and the error returns as text.
+                If Me.Comprobante.Version = "4.0" Then xslt.Load(Me.xsltDirectory & "cadenaoriginal_4_0.xslt")
 
-            ' Only Version "4.0" loads a stylesheet. For any other version, Transform throws on
-            ' the unloaded transform, and the error returns as text.
-            If Me.Comprobante.Version = "4.0" Then xslt.Load(Me.xsltDirectory & "cadenaoriginal_4_0.xslt")
-
-            xslt.Transform(myXPathDoc, writer)
-
-            myXPathDoc.Close()
-            writer.Close()
+                xslt.Transform(myXPathDoc, writer)
+            End Using
 
             ' Every "&lt;", "&gt;" and "&amp;" in the XSLT output becomes a literal "<", ">" and "&".
             ' generaSello signs exactly this string, so any change to this cleanup changes the seal.
@@ -682,8 +677,9 @@ Partial Public Class CFDI40
 
             node = Complemento.Any(i)
 
+            ' A node other than the stamp leaves a stamp chain found before it in place.
             If node.LocalName.ToString <> "TimbreFiscalDigital" Then
-                resp = "Factura sin timbre fiscal"
+                If resp.Length = 0 Then resp = "Factura sin timbre fiscal"
             ElseIf node.LocalName.ToString = "TimbreFiscalDigital" Then
                 ' Attribute names are matched case-insensitively, and unknown attributes are
                 ' ignored.

@@ -363,7 +363,7 @@ Partial Public Class CFDI40
 
         If Concepto.ComplementoConcepto Is Nothing Then
             Concepto.ComplementoConcepto = New ComprobanteConceptoComplementoConcepto()
-        Else
+        ElseIf Concepto.ComplementoConcepto.Any IsNot Nothing Then
             cuenta = Concepto.ComplementoConcepto.Any.Count
         End If
 

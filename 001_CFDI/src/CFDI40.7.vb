@@ -34,7 +34,7 @@ Partial Public Class CFDI40
                             ByVal SalarioDiarioIntegradoSpecified As Boolean,
                             ByVal SalarioDiarioIntegrado As Double,
                             ByVal claveEntFed As String)
-      ' Any exception ends the method quietly. Fields assigned before the failing line keep their
+      ' Any exception goes back to the caller. Fields assigned before the failing line keep their
       ' new values and later ones keep their old values. For example, passing Nothing for
       ' tipocontrato throws on ToLower, so everything from TipoContrato onward is left untouched.
       Try
@@ -389,6 +389,7 @@ Partial Public Class CFDI40
          If claveEntFed.Trim.ToLower = "un" Then nomina.Receptor.ClaveEntFed = c_Estado.UN
 
       Catch ex As Exception
+         Throw
       End Try
    End Sub
 

@@ -115,28 +115,25 @@ Partial Public Class CFDI40
         If TipoPercepcion.Trim.ToLower = "053" Then nomina.Percepciones.Percepcion(Tam).TipoPercepcion = c_TipoPercepcion.Item053
 
 
-        ' The Specified flag follows the type of the latest line only. The accumulated total is
-        ' kept whatever the type.
+        ' Once a severance or retirement line sets its Specified flag, later lines of other types
+        ' leave it set, with the accumulated total.
         If TipoPercepcion.Trim.ToLower = "022" Or TipoPercepcion.Trim.ToLower = "023" Or TipoPercepcion.Trim.ToLower = "025" Then
             nomina.Percepciones.TotalSeparacionIndemnizacionSpecified = True
             ' The amount added comes from the TotalSeparacionIndemnizacion argument, not from the
             ' exempt or taxable amounts of the line.
             nomina.Percepciones.TotalSeparacionIndemnizacion = FormatNumber(nomina.Percepciones.TotalSeparacionIndemnizacion + TotalSeparacionIndemnizacion, DecSoporteMoneda)
-        Else
-            nomina.Percepciones.TotalSeparacionIndemnizacionSpecified = False
         End If
         If TipoPercepcion.Trim.ToLower = "039" Or TipoPercepcion.Trim.ToLower = "044" Then
             nomina.Percepciones.TotalJubilacionPensionRetiroSpecified = True
             nomina.Percepciones.TotalJubilacionPensionRetiro = FormatNumber(nomina.Percepciones.TotalJubilacionPensionRetiro + TotalJubilacionPensionRetiro, DecSoporteMoneda)
-        Else
-            nomina.Percepciones.TotalJubilacionPensionRetiroSpecified = False
         End If
         ' Each 039 or 044 line replaces the whole retirement block, so only the last such line's
-        ' detail remains. 039 fills the single-payment fields and 044 the installment fields.
+        ' detail remains, except that 039's single payment is the retirement total so far. 039
+        ' fills the single-payment fields and 044 the installment fields.
         If TipoPercepcion.Trim.ToLower = "039" Then
             nomina.Percepciones.JubilacionPensionRetiro = New NominaPercepcionesJubilacionPensionRetiro
             nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicionSpecified = True
-            nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = FormatNumber(TotalJubilacionPensionRetiro, DecSoporteMoneda)
+            nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = nomina.Percepciones.TotalJubilacionPensionRetiro
             nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = FormatNumber(IngresoAcumulable, DecSoporteMoneda)
             nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = FormatNumber(IngresoNoAcumulable, DecSoporteMoneda)
         End If
@@ -171,9 +168,8 @@ Partial Public Class CFDI40
             nomina.Percepciones.TotalSueldos = FormatNumber(nomina.Percepciones.TotalExento + nomina.Percepciones.TotalGravado - nomina.Percepciones.TotalJubilacionPensionRetiro - nomina.Percepciones.TotalSeparacionIndemnizacion, DecSoporteMoneda)
         Else
             nomina.Percepciones.TotalSueldosSpecified = True
-            ' This branch does not subtract the retirement or severance totals, even if earlier
-            ' lines added to them.
-            nomina.Percepciones.TotalSueldos = FormatNumber(nomina.Percepciones.TotalExento + nomina.Percepciones.TotalGravado, DecSoporteMoneda)
+            ' The retirement and severance totals that earlier lines added are subtracted here too.
+            nomina.Percepciones.TotalSueldos = FormatNumber(nomina.Percepciones.TotalExento + nomina.Percepciones.TotalGravado - nomina.Percepciones.TotalJubilacionPensionRetiro - nomina.Percepciones.TotalSeparacionIndemnizacion, DecSoporteMoneda)
         End If
 
 

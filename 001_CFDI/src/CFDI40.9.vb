@@ -152,7 +152,7 @@ Partial Public Class CFDI40
             ' Same XmlSerializer rule as above: the other-deductions total is written only once
             ' this flag is True. A payroll made only of "002" deductions omits it.
             nomina.Deducciones.TotalOtrasDeduccionesSpecified = True
-            nomina.Deducciones.TotalOtrasDeducciones = FormatNumber(Convert.ToDouble(nomina.Deducciones.TotalOtrasDeducciones) + Importe.ToString(), DecSoporteMoneda)
+            nomina.Deducciones.TotalOtrasDeducciones = FormatNumber(nomina.Deducciones.TotalOtrasDeducciones + Importe, DecSoporteMoneda)
 
         End If
 

@@ -126,7 +126,7 @@ Partial Public Class CFDI40
     Public Sub datosComprobante(Serie As String, Folio As String, Fecha As Date, formaDePago As String, condicionesDePago As String, Moneda As String, tipoDeCambio As Decimal, tipoComprobante As String, _
                  Exportacion As String, metodoDePago As String, lugarExpedicion As String, Optional Confirmacion As String = "")
 
-        ' An unlisted currency code leaves Comprobante.Moneda as it was.
+        ' Any other code is looked up in the c_Moneda catalog; a code it lacks throws.
         Select Case Moneda.Trim.ToUpper
             Case "MXN", "MN"
                 Comprobante.Moneda = c_Moneda.MXN
@@ -140,6 +140,8 @@ Partial Public Class CFDI40
                 Comprobante.Moneda = c_Moneda.JPY
             Case "COP"
                 Comprobante.Moneda = c_Moneda.COP
+            Case Else
+                Comprobante.Moneda = CType([Enum].Parse(GetType(c_Moneda), Moneda.Trim.ToUpper), c_Moneda)
         End Select
 
         ' The exchange rate is omitted for pesos, XXX and payroll. Every other currency writes it,
@@ -436,7 +438,7 @@ Partial Public Class CFDI40
                 Me.Comprobante.SubTotal += Me.Comprobante.Conceptos(noConcepto).Importe
             Else
                 Me.Comprobante.Conceptos(noConcepto).DescuentoSpecified = False
-                Me.Comprobante.SubTotal += Me.Round(valorUnitario * Me.Comprobante.Conceptos(noConcepto).Cantidad, Me.Presicion)
+                Me.Comprobante.SubTotal += Me.Round((valorUnitario * Me.Comprobante.Conceptos(noConcepto).Cantidad) + (nIepsLitro * Me.Comprobante.Conceptos(noConcepto).Cantidad), Me.Presicion)
 
             End If
         Else

@@ -360,10 +360,10 @@ Partial Public Class CFDI40
 
 
 
-        ' The transferred-total flag stays on only if some entry uses Tasa; the GoTo jumps past
-        ' the line that clears it. The total amount itself is not recomputed here.
+        ' The transferred-total flag stays on only if some entry uses Tasa or Cuota; the GoTo
+        ' jumps past the line that clears it. The total amount itself is not recomputed here.
         For y As Integer = 0 To Me.Comprobante.Impuestos.Traslados.Length - 1
-            If Me.Comprobante.Impuestos.Traslados(y).TipoFactor = c_TipoFactor.Tasa Then
+            If Me.Comprobante.Impuestos.Traslados(y).TipoFactor <> c_TipoFactor.Exento Then
                 Me.Comprobante.Impuestos.TotalImpuestosTrasladadosSpecified = True
                 GoTo siigueentonces
             End If

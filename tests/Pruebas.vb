@@ -1,3 +1,7 @@
+' One test at a time: Mono 6.8 at times crashes the test host when two tests load and compile the
+' library's classes at once.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ' What the tests share: their output folder (data/ holds the certificates and key made for them, see
 ' data/README), a new working folder, and one invoice as a host fills it. The PAC stand-in runs as
 ' test.sh starts it, on 127.0.0.1:18080.

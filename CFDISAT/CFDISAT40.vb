@@ -56,7 +56,7 @@ Imports System.Runtime.InteropServices
     End Sub
 
     Public Function TipoRelacion(ByVal Tipo As String) As Integer
-        Dim nConcepto As CFDI.ComprobanteCfdiRelacionados = fe.TipoRelacion(Tipo)
+        fe.TipoRelacion(Tipo)
         Return fe.Comprobante.CfdiRelacionados.Length - 1
     End Function
 
@@ -74,14 +74,12 @@ Imports System.Runtime.InteropServices
 
 
     Public Function ConceptoNuevo(ByVal ClabeProdServ As String, ByVal noIdentificacion As String, ByVal Cantidad As Double, ByVal claveUnidad As String, ByVal Unidad As String, ByVal Descripcion As String, ByVal valorUnitario As Double, ByVal descuento As Double, ByVal objetoImp As String, Optional ByVal nIepsLitro As Double = 0) As Integer
-        Dim nConcepto As CFDI.ComprobanteConcepto
-        nConcepto = fe.ConceptoNuevo(ClabeProdServ, noIdentificacion, Cantidad, claveUnidad, Unidad, Descripcion, valorUnitario, descuento, objetoImp, nIepsLitro)
+        fe.ConceptoNuevo(ClabeProdServ, noIdentificacion, Cantidad, claveUnidad, Unidad, Descripcion, valorUnitario, descuento, objetoImp, nIepsLitro)
         Return fe.Comprobante.Conceptos.Length - 1
     End Function
 
     Public Sub ConceptoNuevo2(ByVal ClabeProdServ As String, ByVal noIdentificacion As String, ByVal Cantidad As Double, ByVal claveUnidad As String, ByVal Unidad As String, ByVal Descripcion As String, ByVal valorUnitario As Double, ByVal descuento As Double, ByVal objetoImp As String, Optional ByVal nIepsLitro As Double = 0)
-        Dim nConcepto As CFDI.ComprobanteConcepto
-        nConcepto = fe.ConceptoNuevo(ClabeProdServ, noIdentificacion, Cantidad, claveUnidad, Unidad, Descripcion, valorUnitario, descuento, objetoImp, nIepsLitro)
+        fe.ConceptoNuevo(ClabeProdServ, noIdentificacion, Cantidad, claveUnidad, Unidad, Descripcion, valorUnitario, descuento, objetoImp, nIepsLitro)
     End Sub
 
     Public Sub TrasladoImpuesto(ByVal nConcepto As Integer, ByVal nBase As Double, ByVal nImporte As Double, ByVal tipoImpuesto As String, ByVal TipoFactor As String, ByVal TasaCuota As String, Optional ByVal nImpuestoOtro As Double = 0)
@@ -338,8 +336,7 @@ Imports System.Runtime.InteropServices
     End Sub
 
     Public Function ComExtMercancias(ByVal noIdentificacion As String, ByVal ValorDolares As Double, ByVal CantAduanaSpecified As Boolean, ByVal CantidadAduana As Double, ByVal FraArancelariaSpecified As Boolean, ByVal FraccionArancelaria As String, ByVal UnAduanaSpecified As Boolean, ByVal UnidadAduana As String, ByVal ValUnAduanaSpecified As Boolean, ByVal ValorUnitarioAduana As Double) As Integer
-        Dim Concepto As CFDI.ComercioExteriorMercancia
-        Concepto = fe.ComExtMercancias(noIdentificacion, ValorDolares, CantAduanaSpecified, CantidadAduana, FraArancelariaSpecified, FraccionArancelaria, UnAduanaSpecified, UnidadAduana, ValUnAduanaSpecified, ValorUnitarioAduana)
+        fe.ComExtMercancias(noIdentificacion, ValorDolares, CantAduanaSpecified, CantidadAduana, FraArancelariaSpecified, FraccionArancelaria, UnAduanaSpecified, UnidadAduana, ValUnAduanaSpecified, ValorUnitarioAduana)
         Return fe.ComercioExt.Mercancias.Length - 1
     End Function
 
@@ -352,14 +349,12 @@ Imports System.Runtime.InteropServices
 #Region "Pagos"
 
     Public Function creaPagos(ByVal FechaPago As String, ByVal formaDePago As String, ByVal MonedaP As String, ByVal TipoCambioP As Double, ByVal Monto As Double, ByVal NumOperacion As String, ByVal RfcEmisorCtaOrd As String, ByVal NomBancoOrdExt As String, ByVal CtaOrdenante As String, ByVal RfcEmisorCtaBen As String, ByVal CtaBeneficiario As String, Optional ByVal TipoCadPago As String = "", Optional ByVal CertPago As String = "", Optional ByVal CadPago As String = "", Optional ByVal SelloPago As String = "") As Integer
-        Dim Concepto As CFDI.PagosPago
-        Concepto = fe.creaPagos(FechaPago, formaDePago, MonedaP, TipoCambioP, Monto, NumOperacion, RfcEmisorCtaOrd, NomBancoOrdExt, CtaOrdenante, RfcEmisorCtaBen, CtaBeneficiario, TipoCadPago, strToByteArray(CertPago), CadPago, strToByteArray(SelloPago))
+        fe.creaPagos(FechaPago, formaDePago, MonedaP, TipoCambioP, Monto, NumOperacion, RfcEmisorCtaOrd, NomBancoOrdExt, CtaOrdenante, RfcEmisorCtaBen, CtaBeneficiario, TipoCadPago, strToByteArray(CertPago), CadPago, strToByteArray(SelloPago))
         Return fe.pagos.Pago.Length - 1
     End Function
 
     Public Function creaDoctoRelacionado(ByVal nConcepto As Integer, ByVal IdDocumento As String, ByVal Serie As String, ByVal Folio As String, ByVal MonedaDR As String, ByVal EquivalenciaDR As Decimal, ByVal NumParcialidad As Integer, ByVal ImpSaldoAnt As Decimal, ByVal ImpPagado As Decimal, ByVal ImpSaldoInsoluto As Decimal, ByVal ObjetoImpDR As String) As Long
-        Dim Concepto As CFDI.PagosPagoDoctoRelacionado
-        Concepto = fe.creaDoctoRelacionado(fe.pagos.Pago(nConcepto), IdDocumento, Serie, Folio, MonedaDR, EquivalenciaDR, NumParcialidad, ImpSaldoAnt, ImpPagado, ImpSaldoInsoluto, ObjetoImpDR)
+        fe.creaDoctoRelacionado(fe.pagos.Pago(nConcepto), IdDocumento, Serie, Folio, MonedaDR, EquivalenciaDR, NumParcialidad, ImpSaldoAnt, ImpPagado, ImpSaldoInsoluto, ObjetoImpDR)
         Return fe.pagos.Pago(nConcepto).DoctoRelacionado.Length - 1
     End Function
 
@@ -390,8 +385,7 @@ Imports System.Runtime.InteropServices
         fe.CreaCartaPorte(IdCCP, TranspInternac, RegimenAduanero, EntradaSalidaMerc, ViaEntradaSalida, PaisOrigenDestino, RegistroISTMO, UbicacionPoloOrigen, UbicacionPoloDestino)
     End Sub
     Public Function CartaPorteUbicaciones(ByVal TipoUbicacion As String, ByVal IdUbicacion As String, ByVal RFCRemitenteDestinatario As String, ByVal NombreRemitenteDestinatario As String, ByVal RegTrib As String, ByVal ResidenciaFiscal As String, ByVal NumEstacion As String, ByVal NombreEstacion As String, ByVal NavegacionTrafico As String, ByVal FechaHoraSalidaLlegada As DateTime, ByVal TipoEstacion As String, ByVal DistanciaRecorrida As Double) As Long
-        Dim Concepto As CFDI.CartaPorteUbicacion
-        Concepto = fe.CartaPorteUbicaciones(TipoUbicacion, IdUbicacion, RFCRemitenteDestinatario, NombreRemitenteDestinatario, RegTrib, ResidenciaFiscal, NumEstacion, NombreEstacion, NavegacionTrafico, FechaHoraSalidaLlegada, TipoEstacion, DistanciaRecorrida)
+        fe.CartaPorteUbicaciones(TipoUbicacion, IdUbicacion, RFCRemitenteDestinatario, NombreRemitenteDestinatario, RegTrib, ResidenciaFiscal, NumEstacion, NombreEstacion, NavegacionTrafico, FechaHoraSalidaLlegada, TipoEstacion, DistanciaRecorrida)
         Return fe.CartaPorte.Ubicaciones.Length - 1
     End Function
     Public Sub CartaPorteDomicilio(ByVal Concepto As Integer, ByVal Calle As String, ByVal NumExterior As String, ByVal NumInterior As String, ByVal Colonia As String, ByVal Localidad As String, ByVal Referencia As String, ByVal Municipio As String, ByVal Estado As String, ByVal Pais As String, ByVal CodigoPostal As String)
@@ -401,8 +395,7 @@ Imports System.Runtime.InteropServices
         fe.CartaPorteMercancias(UnidadPeso, PesoNetoTotal, CargoPorTasacion, LogisticaInversaRecoleccionDevolucion)
     End Sub
     Public Function CartaPorteMercancia(ByVal BienesTransp As String, ByVal ClaveSTCC As String, ByVal Descripcion As String, ByVal Cantidad As Decimal, ByVal ClaveUnidad As String, ByVal Unidad As String, ByVal Dimensiones As String, ByVal MaterialPeligroso As String, ByVal CveMaterialPeligroso As String, ByVal Embalaje As String, ByVal DescripEmbalaje As String, ByVal SectorCOFEPRIS As String, ByVal NombreIngredienteActivo As String, ByVal NomQuimico As String, ByVal DenominacionGenericaProd As String, ByVal DenominacionDistintivaProd As String, ByVal Fabricante As String, ByVal FechaCaducidad As String, ByVal LoteMedicamento As String, ByVal FormaFarmaceutica As String, ByVal CondicionesEspTransp As String, ByVal RegistroSanitarioFolioAutorizacion As String, ByVal PermisoImportacion As String, ByVal FolioImpoVUCEM As String, ByVal NumCAS As String, ByVal RazonSocialEmpImp As String, ByVal NumRegSanPlagCOFEPRIS As String, ByVal DatosFabricante As String, ByVal DatosFormulador As String, ByVal DatosMaquilador As String, ByVal UsoAutorizado As String, ByVal PesoEnKg As Decimal, ByVal ValorMercancia As Decimal, ByVal Moneda As String, ByVal FraccionArancelaria As String, ByVal UUIDComercioExt As String, ByVal TipoMateria As String, ByVal DescripcionMateria As String) As Long
-        Dim Concepto As CFDI.CartaPorteMercanciasMercancia
-        Concepto = fe.CartaPorteMercancia(BienesTransp, ClaveSTCC, Descripcion, Cantidad, ClaveUnidad, Unidad, Dimensiones, MaterialPeligroso, CveMaterialPeligroso, Embalaje, DescripEmbalaje, SectorCOFEPRIS, NombreIngredienteActivo, NomQuimico, DenominacionGenericaProd, DenominacionDistintivaProd, Fabricante, FechaCaducidad, LoteMedicamento, FormaFarmaceutica, CondicionesEspTransp, RegistroSanitarioFolioAutorizacion, PermisoImportacion, FolioImpoVUCEM, NumCAS, RazonSocialEmpImp, NumRegSanPlagCOFEPRIS, DatosFabricante, DatosFormulador, DatosMaquilador, UsoAutorizado, PesoEnKg, ValorMercancia, Moneda, FraccionArancelaria, UUIDComercioExt, TipoMateria, DescripcionMateria)
+        fe.CartaPorteMercancia(BienesTransp, ClaveSTCC, Descripcion, Cantidad, ClaveUnidad, Unidad, Dimensiones, MaterialPeligroso, CveMaterialPeligroso, Embalaje, DescripEmbalaje, SectorCOFEPRIS, NombreIngredienteActivo, NomQuimico, DenominacionGenericaProd, DenominacionDistintivaProd, Fabricante, FechaCaducidad, LoteMedicamento, FormaFarmaceutica, CondicionesEspTransp, RegistroSanitarioFolioAutorizacion, PermisoImportacion, FolioImpoVUCEM, NumCAS, RazonSocialEmpImp, NumRegSanPlagCOFEPRIS, DatosFabricante, DatosFormulador, DatosMaquilador, UsoAutorizado, PesoEnKg, ValorMercancia, Moneda, FraccionArancelaria, UUIDComercioExt, TipoMateria, DescripcionMateria)
         Return fe.CartaPorte.Mercancias.Mercancia.Length - 1
     End Function
     Public Sub CartaPorteMercanciaDocumentacionAduanera(ByVal Concepto As Integer, ByVal TipoDocumento As String, ByVal NumPedimento As String, ByVal IdentDocAduanero As String, ByVal RFCImpo As String)
@@ -445,8 +438,7 @@ Imports System.Runtime.InteropServices
         fe.CartaPorteTransFerrDerecho(TipoDerechoDePaso, KilometrajePagado)
     End Sub
     Public Function CartaPorteTransFerrCarro(ByVal TipoCarro As String, ByVal MatriculaCarro As String, ByVal GuiaCarro As String, ByVal ToneladasNetasCarro As Decimal) As Long
-        Dim Concepto As CFDI.CartaPorteMercanciasTransporteFerroviarioCarro
-        Concepto = fe.CartaPorteTransFerrCarro(TipoCarro, MatriculaCarro, GuiaCarro, ToneladasNetasCarro)
+        fe.CartaPorteTransFerrCarro(TipoCarro, MatriculaCarro, GuiaCarro, ToneladasNetasCarro)
         Return fe.CartaPorte.Mercancias.TransporteFerroviario.Carro.Length - 1
     End Function
 
@@ -455,14 +447,12 @@ Imports System.Runtime.InteropServices
     End Sub
 
     Public Function CartaPorteTipoFigura(ByVal TipoFigura As String, ByVal RFCFigura As String, ByVal NumLicencia As String, ByVal NombreFigura As String, ByVal NumRegIdTribFigura As String, ByVal ResidenciaFiscalFigura As String) As Long
-        Dim Concepto As CFDI.CartaPorteTiposFigura
-        Concepto = fe.CartaPorteTipoFigura(TipoFigura, RFCFigura, NumLicencia, NombreFigura, NumRegIdTribFigura, ResidenciaFiscalFigura)
+        fe.CartaPorteTipoFigura(TipoFigura, RFCFigura, NumLicencia, NombreFigura, NumRegIdTribFigura, ResidenciaFiscalFigura)
         Return fe.CartaPorte.FiguraTransporte.Length - 1
     End Function
 
     Public Function CartaPorteTipFigPartTrans(ByVal ConceptoFigura As Integer, ByVal ParteTransporte As String) As Long
-        Dim Concepto As CFDI.CartaPorteTiposFiguraPartesTransporte
-        Concepto = fe.CartaPorteTipFigPartTrans(fe.CartaPorte.FiguraTransporte(ConceptoFigura), ParteTransporte)
+        fe.CartaPorteTipFigPartTrans(fe.CartaPorte.FiguraTransporte(ConceptoFigura), ParteTransporte)
         Return fe.CartaPorte.FiguraTransporte(ConceptoFigura).PartesTransporte.Length - 1
     End Function
     Public Sub CartaPorteTipFigDom(ByVal ConceptoFigura As Integer, ByVal Calle As String, ByVal NumeroExterior As String, ByVal NumeroInterior As String, ByVal Colonia As String, ByVal Localidad As String, ByVal Referencia As String, ByVal Municipio As String, ByVal Estado As String, ByVal Pais As String, ByVal CodigoPostal As String)
@@ -634,15 +624,11 @@ Imports System.Runtime.InteropServices
 #Region "Consultas al SAT"
 
     Public Function buscaCodigoSat(ByVal ToSearch As String) As ADOR.Recordset
-        Dim rsBusca As ADOR.Recordset
-        rsBusca = fe.rsBuscaCodigoSat(ToSearch)
-        Return rsBusca
+        Return fe.rsBuscaCodigoSat(ToSearch)
     End Function
 
     Public Function rsCatalogosSAT(ByVal Catalogo As String, ByVal Descripcion As String) As ADOR.Recordset
-        Dim rsCat As ADOR.Recordset
-        rsCat = fe.rsCatalogosSAT(Catalogo, Descripcion)
-        Return rsCat
+        Return fe.rsCatalogosSAT(Catalogo, Descripcion)
     End Function
 
 #End Region

@@ -316,8 +316,8 @@ Partial Public Class CFDI40
         If copropiedad = True Then
             Me.notariospublicos.DatosEnajenante.CoproSocConyugalE = NotariosPublicosDatosEnajenanteCoproSocConyugalE.Si
 
-            Dim Enajentante As New NotariosPublicosDatosEnajenanteDatosEnajenantesCopSCDatosEnajenanteCopSC
-            With Enajentante
+            Dim Enajenante As New NotariosPublicosDatosEnajenanteDatosEnajenantesCopSCDatosEnajenanteCopSC
+            With Enajenante
                 .Nombre = nombre
                 If Not String.IsNullOrEmpty(apaterno) Then .ApellidoPaterno = apaterno
                 If Not String.IsNullOrEmpty(amaterno) Then .ApellidoMaterno = amaterno
@@ -331,7 +331,7 @@ Partial Public Class CFDI40
                 numreg = Me.Enajenantes.DatosEnajenanteCopSC.Count
             End If
             ReDim Preserve Me.Enajenantes.DatosEnajenanteCopSC(numreg)
-            Me.Enajenantes.DatosEnajenanteCopSC(numreg) = Enajentante
+            Me.Enajenantes.DatosEnajenanteCopSC(numreg) = Enajenante
 
             ' Enajenantes lives on the instance, so each co-ownership call attaches the whole list
             ' gathered so far. That includes sellers added before a single-seller call replaced
@@ -344,14 +344,14 @@ Partial Public Class CFDI40
             Me.notariospublicos.DatosEnajenante.CoproSocConyugalE = NotariosPublicosDatosEnajenanteCoproSocConyugalE.No
 
             Me.notariospublicos.DatosEnajenante.Item = New NotariosPublicosDatosEnajenanteDatosUnEnajenante
-            Dim Enajentante As New NotariosPublicosDatosEnajenanteDatosUnEnajenante
+            Dim Enajenante As New NotariosPublicosDatosEnajenanteDatosUnEnajenante
 
-            Enajentante.Nombre = nombre
-            If Not String.IsNullOrEmpty(apaterno) Then Enajentante.ApellidoPaterno = apaterno
-            If Not String.IsNullOrEmpty(amaterno) Then Enajentante.ApellidoMaterno = amaterno
-            Enajentante.RFC = rfc
-            If Not String.IsNullOrEmpty(curp) Then Enajentante.CURP = curp
-            Me.notariospublicos.DatosEnajenante.Item = Enajentante
+            Enajenante.Nombre = nombre
+            If Not String.IsNullOrEmpty(apaterno) Then Enajenante.ApellidoPaterno = apaterno
+            If Not String.IsNullOrEmpty(amaterno) Then Enajenante.ApellidoMaterno = amaterno
+            Enajenante.RFC = rfc
+            If Not String.IsNullOrEmpty(curp) Then Enajenante.CURP = curp
+            Me.notariospublicos.DatosEnajenante.Item = Enajenante
         End If
 
     End Sub

@@ -76,30 +76,30 @@ Partial Public Class CFDI40
     ''' or factor.
     ''' </summary>
     Public Sub PagosImpuestosPRet(Concepto As Pagos10.PagosPago, ImpuestoP As String, ImporteP As Decimal)
-        Dim indT As Integer = 0
+        Dim indR As Integer = 0
 
         If Concepto.ImpuestosP Is Nothing Then Concepto.ImpuestosP = New Pagos10.PagosPagoImpuestosP
         If Concepto.ImpuestosP.RetencionesP Is Nothing Then
-            indT = 0
+            indR = 0
         Else
-            indT = Concepto.ImpuestosP.RetencionesP.Length
+            indR = Concepto.ImpuestosP.RetencionesP.Length
         End If
-        ReDim Preserve Concepto.ImpuestosP.RetencionesP(indT)
-        Concepto.ImpuestosP.RetencionesP(indT) = New Pagos10.PagosPagoImpuestosPRetencionP
+        ReDim Preserve Concepto.ImpuestosP.RetencionesP(indR)
+        Concepto.ImpuestosP.RetencionesP(indR) = New Pagos10.PagosPagoImpuestosPRetencionP
 
         ' An unrecognized tax name leaves ImpuestoP at its default value. ImpuestoP must not be
         ' Nothing.
         Select Case ImpuestoP.ToUpper
             Case "ISR"
-                Concepto.ImpuestosP.RetencionesP(indT).ImpuestoP = Pagos10.c_Impuesto.Item001
+                Concepto.ImpuestosP.RetencionesP(indR).ImpuestoP = Pagos10.c_Impuesto.Item001
             Case "IVA"
-                Concepto.ImpuestosP.RetencionesP(indT).ImpuestoP = Pagos10.c_Impuesto.Item002
+                Concepto.ImpuestosP.RetencionesP(indR).ImpuestoP = Pagos10.c_Impuesto.Item002
             Case "IEPS"
-                Concepto.ImpuestosP.RetencionesP(indT).ImpuestoP = Pagos10.c_Impuesto.Item003
+                Concepto.ImpuestosP.RetencionesP(indR).ImpuestoP = Pagos10.c_Impuesto.Item003
         End Select
 
 
-        Concepto.ImpuestosP.RetencionesP(indT).ImporteP = FormatNumber(ImporteP, DecSoporteMoneda)
+        Concepto.ImpuestosP.RetencionesP(indR).ImporteP = FormatNumber(ImporteP, DecSoporteMoneda)
     End Sub
 
     ''' <summary>

@@ -294,14 +294,14 @@ Partial Public Class CFDI40
         Dim xmlSerializer As New System.Xml.Serialization.XmlSerializer(GetType(LeyendasFiscales))
         Dim stringWriter As New System.IO.StringWriter
         Dim xmlTextWriter As New System.Xml.XmlTextWriter(stringWriter)
-        Dim nsNomina As New System.Xml.Serialization.XmlSerializerNamespaces
+        Dim nsLeyendas As New System.Xml.Serialization.XmlSerializerNamespaces
         ' This prefix matches the one that salvaComprobante registers for a
         ' leyendasFisc:LeyendasFiscales node. A different prefix here would not be recognized by
         ' that match.
-        nsNomina.Add("leyendasFisc", "http://www.sat.gob.mx/leyendasFiscales")
+        nsLeyendas.Add("leyendasFisc", "http://www.sat.gob.mx/leyendasFiscales")
         ' No indentation, so the fragment comes out on a single line.
         xmlTextWriter.Formatting = System.Xml.Formatting.None
-        xmlSerializer.Serialize(xmlTextWriter, leyendasFisc, nsNomina)
+        xmlSerializer.Serialize(xmlTextWriter, leyendasFisc, nsLeyendas)
         Return stringWriter.ToString()
     End Function
 
@@ -341,7 +341,7 @@ Partial Public Class CFDI40
             ' Each save points xmlMain at the file it writes, so a new Serie or Folio gives a new
             ' file that later steps read.
             xmlMain = nombreXML
-            Dim s1 As New System.Xml.Serialization.XmlSerializer(GetType(Comprobante))
+            Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(Comprobante))
 
             'ajustes para poner los schemaLocation
             If Comprobante.xmlns Is Nothing Then
@@ -510,7 +510,7 @@ Partial Public Class CFDI40
             ' only now; it is closed, and its buffered output flushed, before the read-back below,
             ' also when serializing fails.
             Using file As New System.IO.StreamWriter(nombreXML)
-                s1.Serialize(file, Comprobante)
+                serializer.Serialize(file, Comprobante)
             End Using
 
             ' The saved document is read back as UTF-8 into ComprobanteXML. That value is only

@@ -629,13 +629,13 @@ Partial Public Class CFDI40
             mySettings.ProhibitDtd = False
             mySettings.XmlResolver = Nothing
             ' Both files are closed when the block ends, also when the transform fails.
-            Using myXPathDoc As XmlReader = XmlReader.Create(Me.xmlMain, mySettings), writer As New System.Xml.XmlTextWriter(Me.ArchivoCadenaOriginal, System.Text.Encoding.UTF8)
+            Using comprobanteReader As XmlReader = XmlReader.Create(Me.xmlMain, mySettings), writer As New System.Xml.XmlTextWriter(Me.ArchivoCadenaOriginal, System.Text.Encoding.UTF8)
 
                 ' Only Version "4.0" loads a stylesheet. For any other version, Transform throws on
                 ' the unloaded transform, and the error returns as text.
                 If Me.Comprobante.Version = "4.0" Then xslt.Load(Me.xsltDirectory & "cadenaoriginal_4_0.xslt")
 
-                xslt.Transform(myXPathDoc, writer)
+                xslt.Transform(comprobanteReader, writer)
             End Using
 
             ' Every "&lt;", "&gt;" and "&amp;" in the XSLT output becomes a literal "<", ">" and "&".

@@ -13,14 +13,14 @@ Partial Public Class CFDI40
     ''' logged and swallowed, and rows added before the failure stay on the comprobante.
     ''' </summary>
     Public Sub calculaImpuestosTraslados()
-        Dim applyIVA_EX As Decimal = 0
-        Dim IVA_EX_Base As Decimal = 0
+        Dim applyIVA_0 As Decimal = 0
+        Dim IVA_0_Base As Decimal = 0
         Dim IVA_8_Importe As Decimal = 0
         Dim IVA_8_Base As Decimal = 0
         Dim IVA_16_Importe As Decimal = 0
         Dim IVA_16_Base As Decimal = 0
-        Dim applyIEPS_EX As Decimal = 0
-        Dim IEPS_EX_Base As Decimal = 0
+        Dim applyIEPS_0 As Decimal = 0
+        Dim IEPS_0_Base As Decimal = 0
         Dim IEPS_3_Importe As Decimal = 0
         Dim IEPS_3_Base As Decimal = 0
         Dim IEPS_6_Importe As Decimal = 0
@@ -73,8 +73,8 @@ Partial Public Class CFDI40
                             ' Zero-rate VAT is tracked with a flag rather than by its base, so its
                             ' row is still emitted when the bases add up to zero.
                             If impuestosTraslado.Impuesto = c_Impuesto.Item002 And impuestosTraslado.TasaOCuota = "0.000000" Then
-                                IVA_EX_Base += impuestosTraslado.Base
-                                applyIVA_EX = 1
+                                IVA_0_Base += impuestosTraslado.Base
+                                applyIVA_0 = 1
                             End If
                             If impuestosTraslado.Impuesto = c_Impuesto.Item002 And impuestosTraslado.TasaOCuota = "0.080000" Then
                                 IVA_8_Base += impuestosTraslado.Base
@@ -85,8 +85,8 @@ Partial Public Class CFDI40
                                 IVA_16_Base += impuestosTraslado.Base
                             End If
                             If impuestosTraslado.Impuesto = c_Impuesto.Item003 And impuestosTraslado.TasaOCuota = "0.000000" Then
-                                IEPS_EX_Base += impuestosTraslado.Base
-                                applyIEPS_EX = 1
+                                IEPS_0_Base += impuestosTraslado.Base
+                                applyIEPS_0 = 1
                             End If
                             If impuestosTraslado.Impuesto = c_Impuesto.Item003 And impuestosTraslado.TasaOCuota = "0.030000" Then
                                 IEPS_3_Base += impuestosTraslado.Base
@@ -181,8 +181,8 @@ Partial Public Class CFDI40
             ' VAT rows are emitted when the summed base is positive, but the IEPS rows further
             ' down need a positive summed Importe. An IEPS group whose tax is zero is therefore
             ' dropped even when its base is not.
-            If applyIVA_EX > 0 Then
-                Traslados(IVA_EX_Base, "IVA", "TASA", "0.000000", 0, 0)
+            If applyIVA_0 > 0 Then
+                Traslados(IVA_0_Base, "IVA", "TASA", "0.000000", 0, 0)
             End If
             If IVA_8_Base > 0 Then
                 ' Only the tax amount is rounded to DecSoporteMoneda; the base is passed on at
@@ -194,8 +194,8 @@ Partial Public Class CFDI40
             End If
             ' Zero-rate IEPS uses the same flag rule as zero-rate VAT, so the row appears even
             ' with a zero base.
-            If applyIEPS_EX > 0 Then
-                Traslados(IEPS_EX_Base, "IEPS", "TASA", "0.000000", 0, 0)
+            If applyIEPS_0 > 0 Then
+                Traslados(IEPS_0_Base, "IEPS", "TASA", "0.000000", 0, 0)
             End If
             If IEPS_3_Importe > 0 Then
                 Traslados(IEPS_3_Base, "IEPS", "TASA", "0.030000", Round(IEPS_3_Importe, DecSoporteMoneda), 0)
@@ -594,14 +594,14 @@ Partial Public Class CFDI40
         If Detallistas Is Nothing Then
             Return ""
         Else
-            Dim serDestalle As XmlSerializer = New XmlSerializer(GetType(detallista))
+            Dim serDetallista As XmlSerializer = New XmlSerializer(GetType(detallista))
             Dim sWriter As New StringWriter()
             Dim xtWriter As New XmlTextWriter(sWriter)
             Dim sNameSpace As New XmlSerializerNamespaces()
             sNameSpace.Add("detallista", "http://www.sat.gob.mx/detallista")
 
             xtWriter.Formatting = Formatting.None
-            serDestalle.Serialize(xtWriter, Detallistas, sNameSpace)
+            serDetallista.Serialize(xtWriter, Detallistas, sNameSpace)
             Return sWriter.ToString
         End If
 

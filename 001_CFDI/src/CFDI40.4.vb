@@ -70,7 +70,7 @@ Partial Public Class CFDI40
     End Sub
     Public Sub specialInstruccionDetallistaXML(ByVal Code As Integer, ByVal Text As String)
         Dim Numero As Integer = 0
-        Dim Calle As Integer = 0
+        Dim Linea As Integer = 0
 
         ' Appends one entry. With two instructions present, Numero is 2, ReDim Preserve raises the
         ' upper bound to 2 (length 3), and the new entry goes in slot 2. ReDim Preserve on a
@@ -92,16 +92,16 @@ Partial Public Class CFDI40
                 Detallistas.specialInstruction(Numero).code = detallistaSpecialInstructionCode.ZZZ
         End Select
 
-        ' The instruction was created just above, so text is always Nothing here and Calle is
+        ' The instruction was created just above, so text is always Nothing here and Linea is
         ' always 0. Each call yields a new instruction with exactly one text line.
-        If Detallistas.specialInstruction(Numero).text Is Nothing Then Calle = 0 Else Calle = Detallistas.specialInstruction(Numero).text.Count
+        If Detallistas.specialInstruction(Numero).text Is Nothing Then Linea = 0 Else Linea = Detallistas.specialInstruction(Numero).text.Count
 
-        ReDim Preserve Detallistas.specialInstruction(Numero).text(Calle)
+        ReDim Preserve Detallistas.specialInstruction(Numero).text(Linea)
 
-        Detallistas.specialInstruction(Numero).text(Calle) = Text
+        Detallistas.specialInstruction(Numero).text(Linea) = Text
     End Sub
     Public Sub orderIdentificationDetallistaXML(ByVal Value As String, ByVal Specified As Boolean, ByVal Fecha As Date)
-        Dim Albaran As Integer = 0
+        Dim Numero As Integer = 0
 
         If Detallistas.orderIdentification Is Nothing Then
 
@@ -110,14 +110,14 @@ Partial Public Class CFDI40
         End If
 
         ' Appends one reference per call. Its type is always ON, whatever the value.
-        If Detallistas.orderIdentification.referenceIdentification Is Nothing Then Albaran = 0 Else Albaran = Detallistas.orderIdentification.referenceIdentification.Count
+        If Detallistas.orderIdentification.referenceIdentification Is Nothing Then Numero = 0 Else Numero = Detallistas.orderIdentification.referenceIdentification.Count
 
-        ReDim Preserve Detallistas.orderIdentification.referenceIdentification(Albaran)
+        ReDim Preserve Detallistas.orderIdentification.referenceIdentification(Numero)
 
-        Detallistas.orderIdentification.referenceIdentification(Albaran) = New detallistaOrderIdentificationReferenceIdentification
+        Detallistas.orderIdentification.referenceIdentification(Numero) = New detallistaOrderIdentificationReferenceIdentification
 
-        Detallistas.orderIdentification.referenceIdentification(Albaran).type = detallistaOrderIdentificationReferenceIdentificationType.ON
-        Detallistas.orderIdentification.referenceIdentification(Albaran).Value = Value
+        Detallistas.orderIdentification.referenceIdentification(Numero).type = detallistaOrderIdentificationReferenceIdentificationType.ON
+        Detallistas.orderIdentification.referenceIdentification(Numero).Value = Value
         ' The date and its flag belong to orderIdentification, not to a single reference. Each
         ' call overwrites them, so the last call's date covers every reference added so far.
         Detallistas.orderIdentification.ReferenceDateSpecified = Specified

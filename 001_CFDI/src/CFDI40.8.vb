@@ -7,7 +7,7 @@ Imports System
 Partial Public Class CFDI40
 
 
-#Region "ComplementoPago"
+#Region "Complemento Nomina"
 
     ''' <summary>
     ''' Appends one subcontracting record to the employee receiver. Nomina.Receptor must already

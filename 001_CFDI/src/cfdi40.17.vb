@@ -199,14 +199,14 @@ Partial Public Class CFDI40
         'la bandera si requiere de decimales o es en moneda nacional y deshecha los decimales
         'Ej. MontoFactura, "Pesos", MNx.
         Dim Resultado As String
-        Dim CentenasLetra As String = ""
-        Dim DecenasLetra As Long
-        Dim UnidadTexto As Long
-        Dim CentenaMil As Long
-        Dim CentenaMillon As String = ""
-        Dim CentenaMillonLetra As String = ""
-        Dim CentenaMilLetra As Long
-        Dim CentenasMilLetra As Long
+        Dim UnidadesLetra As String = ""
+        Dim Decenas As Long
+        Dim Unidades As Long
+        Dim Centenas As Long
+        Dim MillonesLetra As String = ""
+        Dim MilesLetra As String = ""
+        Dim Miles As Long
+        Dim Millones As Long
         Dim EntRedonda As Double
         Dim CC As String = ""
         Dim DC As String = ""
@@ -221,150 +221,150 @@ Partial Public Class CFDI40
 
         ' Only a whole part of 0 is written as CERO; 0.50 with cents gives CERO 50 /100.
         If Numero = 0 Then
-            CentenasLetra = "CERO "
+            UnidadesLetra = "CERO "
         End If
         If Numero >= 1 Then
             ' Storing into a Long rounds to the nearest digit and absorbs binary error: 123 gives
             ' (12.3 - 12) * 10 = 3.0000000000000071, stored as 3.
-            UnidadTexto = (((Numero / 10 - Int(Numero / 10)) * 10))
+            Unidades = (((Numero / 10 - Int(Numero / 10)) * 10))
             Numero = Int(Numero / 10)
         End If
         If Numero >= 1 Then
-            DecenasLetra = (((Numero / 10 - Int(Numero / 10)) * 10))
+            Decenas = (((Numero / 10 - Int(Numero / 10)) * 10))
             Numero = Int(Numero / 10)
         End If
         If Numero >= 1 Then
-            CentenaMil = (((Numero / 10 - Int(Numero / 10)) * 10))
+            Centenas = (((Numero / 10 - Int(Numero / 10)) * 10))
             Numero = Int(Numero / 10)
         End If
         If Numero >= 1 Then
             ' The next three digits are the thousands group (0 to 999), then the millions group;
             ' nothing above the millions is read. Example: 1234567 gives units 7, tens 6, hundreds
             ' 5, thousands 234, millions 1.
-            CentenaMilLetra = (((Numero / 1000 - Int(Numero / 1000)) * 1000))
+            Miles = (((Numero / 1000 - Int(Numero / 1000)) * 1000))
             Numero = Int(Numero / 1000)
         End If
         If Numero >= 1 Then
-            CentenasMilLetra = (((Numero / 1000 - Int(Numero / 1000)) * 1000))
+            Millones = (((Numero / 1000 - Int(Numero / 1000)) * 1000))
             Numero = Int(Numero / 1000)
         End If
-        If DecenasLetra = 1 Then
-            Select Case UnidadTexto
+        If Decenas = 1 Then
+            Select Case Unidades
                 Case 0
-                    CentenasLetra = ""
+                    UnidadesLetra = ""
                     DC = "DIEZ"
                 Case 1
-                    CentenasLetra = "ONCE"
+                    UnidadesLetra = "ONCE"
                 Case 2
-                    CentenasLetra = "DOCE"
+                    UnidadesLetra = "DOCE"
                 Case 3
-                    CentenasLetra = "TRECE"
+                    UnidadesLetra = "TRECE"
                 Case 4
-                    CentenasLetra = "CATORCE"
+                    UnidadesLetra = "CATORCE"
                 Case 5
-                    CentenasLetra = "QUINCE"
+                    UnidadesLetra = "QUINCE"
                 Case 6
-                    CentenasLetra = "DIECISEIS"
+                    UnidadesLetra = "DIECISEIS"
                 Case 7
-                    CentenasLetra = "DIECISIETE"
+                    UnidadesLetra = "DIECISIETE"
                 Case 8
-                    CentenasLetra = "DIECIOCHO"
+                    UnidadesLetra = "DIECIOCHO"
                 Case 9
-                    CentenasLetra = "DIECINUEVE"
+                    UnidadesLetra = "DIECINUEVE"
             End Select
         End If
-        If DecenasLetra = 2 Then
-            Select Case UnidadTexto
+        If Decenas = 2 Then
+            Select Case Unidades
                 Case 0
-                    CentenasLetra = ""
+                    UnidadesLetra = ""
                     DC = "VEINTE"
                 Case 1
-                    CentenasLetra = "VEINTIUNO"
+                    UnidadesLetra = "VEINTIUNO"
                 Case 2
-                    CentenasLetra = "VEINTIDOS"
+                    UnidadesLetra = "VEINTIDOS"
                 Case 3
-                    CentenasLetra = "VEINTITRES"
+                    UnidadesLetra = "VEINTITRES"
                 Case 4
-                    CentenasLetra = "VEINTICUATRO"
+                    UnidadesLetra = "VEINTICUATRO"
                 Case 5
-                    CentenasLetra = "VEINTICINCO"
+                    UnidadesLetra = "VEINTICINCO"
                 Case 6
-                    CentenasLetra = "VEINTISEIS"
+                    UnidadesLetra = "VEINTISEIS"
                 Case 7
-                    CentenasLetra = "VEINTISIETE"
+                    UnidadesLetra = "VEINTISIETE"
                 Case 8
-                    CentenasLetra = "VEINTIOCHO"
+                    UnidadesLetra = "VEINTIOCHO"
                 Case 9
-                    CentenasLetra = "VEINTINUEVE"
+                    UnidadesLetra = "VEINTINUEVE"
             End Select
         End If
-        If DecenasLetra >= 3 Or DecenasLetra = 0 Then
-            Select Case UnidadTexto
+        If Decenas >= 3 Or Decenas = 0 Then
+            Select Case Unidades
                 Case 1
-                    CentenasLetra = "UN"
+                    UnidadesLetra = "UN"
                     ' One on its own is UNO; after a tens word it is UN, as in TREINTA Y UN.
-                    If DecenasLetra = 0 Then
-                        CentenasLetra = "UNO"
+                    If Decenas = 0 Then
+                        UnidadesLetra = "UNO"
                     End If
                 Case 2
-                    CentenasLetra = "DOS"
+                    UnidadesLetra = "DOS"
                 Case 3
-                    CentenasLetra = "TRES"
+                    UnidadesLetra = "TRES"
                 Case 4
-                    CentenasLetra = "CUATRO"
+                    UnidadesLetra = "CUATRO"
                 Case 5
-                    CentenasLetra = "CINCO"
+                    UnidadesLetra = "CINCO"
                 Case 6
-                    CentenasLetra = "SEIS"
+                    UnidadesLetra = "SEIS"
                 Case 7
-                    CentenasLetra = "SIETE"
+                    UnidadesLetra = "SIETE"
                 Case 8
-                    CentenasLetra = "OCHO"
+                    UnidadesLetra = "OCHO"
                 Case 9
-                    CentenasLetra = "NUEVE"
+                    UnidadesLetra = "NUEVE"
             End Select
-            Select Case DecenasLetra
+            Select Case Decenas
                 Case 3
                     DC = "TREINTA"
-                    If UnidadTexto >= 1 Then
+                    If Unidades >= 1 Then
                         DC = "TREINTA Y"
                     End If
                 Case 4
                     DC = "CUARENTA"
-                    If UnidadTexto >= 1 Then
+                    If Unidades >= 1 Then
                         DC = "CUARENTA Y"
                     End If
                 Case 5
                     DC = "CINCUENTA"
-                    If UnidadTexto >= 1 Then
+                    If Unidades >= 1 Then
                         DC = "CINCUENTA Y"
                     End If
                 Case 6
                     DC = "SESENTA"
-                    If UnidadTexto >= 1 Then
+                    If Unidades >= 1 Then
                         DC = "SESENTA Y"
                     End If
                 Case 7
                     DC = "SETENTA"
-                    If UnidadTexto >= 1 Then
+                    If Unidades >= 1 Then
                         DC = "SETENTA Y"
                     End If
                 Case 8
                     DC = "OCHENTA"
-                    If UnidadTexto >= 1 Then
+                    If Unidades >= 1 Then
                         DC = "OCHENTA Y"
                     End If
                 Case 9
                     DC = "NOVENTA"
-                    If UnidadTexto >= 1 Then
+                    If Unidades >= 1 Then
                         DC = "NOVENTA Y"
                     End If
             End Select
         End If
-        Select Case CentenaMil
+        Select Case Centenas
             Case 1
                 ' Exactly 100 in the hundreds place is CIEN; 101 to 199 use CIENTO.
-                If UnidadTexto = 0 And DecenasLetra = 0 Then
+                If Unidades = 0 And Decenas = 0 Then
                     CC = "CIEN"
                 Else
                     CC = "CIENTO"
@@ -386,27 +386,27 @@ Partial Public Class CFDI40
             Case 9
                 CC = "NOVECIENTOS"
         End Select
-        If CentenaMilLetra > 0 Then
-            If CentenaMilLetra = 1 Then
-                CentenaMillonLetra = "UN MIL"
+        If Miles > 0 Then
+            If Miles = 1 Then
+                MilesLetra = "UN MIL"
             End If
-            If CentenaMilLetra > 1 Then
+            If Miles > 1 Then
                 ' The group is written by a recursive call without cents, so 234000 gives
                 ' DOSCIENTOS TREINTA Y CUATRO MIL.
-                CentenaMillonLetra = PonLetra(CentenaMilLetra, "", False) & " MIL"
+                MilesLetra = PonLetra(Miles, "", False) & " MIL"
             End If
         End If
-        If CentenasMilLetra > 0 Then
-            If CentenasMilLetra = 1 Then
-                CentenaMillon = "UN MILLON"
+        If Millones > 0 Then
+            If Millones = 1 Then
+                MillonesLetra = "UN MILLON"
             End If
-            If CentenasMilLetra > 1 Then
-                CentenaMillon = PonLetra(CentenasMilLetra, "", False) & " MILLONES"
+            If Millones > 1 Then
+                MillonesLetra = PonLetra(Millones, "", False) & " MILLONES"
             End If
         End If
         ' Empty parts still add their separating space, so the result can hold runs of spaces
         ' inside. Its ends are trimmed only when cents are appended.
-        Resultado = Trim(CentenaMillon) & " " & Trim(CentenaMillonLetra) & " " & Trim(CC) & " " & Trim(DC) & " " & Trim(CentenasLetra)
+        Resultado = Trim(MillonesLetra) & " " & Trim(MilesLetra) & " " & Trim(CC) & " " & Trim(DC) & " " & Trim(UnidadesLetra)
 
         Leyenda = Trim(Leyenda)
         If bolDecimales Then
@@ -452,9 +452,9 @@ Partial Public Class CFDI40
     Public Function restauraString(ByVal xmlData As String) As String
         'Primero leemos el xml
         Try
-            Dim reader As System.Xml.Serialization.XmlSerializer = New System.Xml.Serialization.XmlSerializer(GetType(Comprobante))
+            Dim serializer As System.Xml.Serialization.XmlSerializer = New System.Xml.Serialization.XmlSerializer(GetType(Comprobante))
             Dim textReader As System.IO.StringReader = New System.IO.StringReader(xmlData)
-            Comprobante = CType(reader.Deserialize(textReader), Comprobante)
+            Comprobante = CType(serializer.Deserialize(textReader), Comprobante)
             textReader.Close()
             If Comprobante.Complemento IsNot Nothing Then
                 For x As Integer = 0 To Comprobante.Complemento.Any.Count - 1
@@ -494,14 +494,14 @@ Partial Public Class CFDI40
     ''' Same as restauraString, but reads from a file path.
     ''' </summary>
     Public Function restauraComprobante(ByVal xmlFile As String) As String
-        Dim reader As System.Xml.Serialization.XmlSerializer = New System.Xml.Serialization.XmlSerializer(GetType(Comprobante))
+        Dim serializer As System.Xml.Serialization.XmlSerializer = New System.Xml.Serialization.XmlSerializer(GetType(Comprobante))
         ' The reader opens before Try, so a missing or locked file raises an exception to the
         ' caller instead of returning an "Error:" string.
         Dim textReader As System.IO.StreamReader = New System.IO.StreamReader(xmlFile)
         Try
             ' xmlMain is set before parsing, so it holds the path even when parsing fails.
             xmlMain = xmlFile
-            Comprobante = CType(reader.Deserialize(textReader), Comprobante)
+            Comprobante = CType(serializer.Deserialize(textReader), Comprobante)
             textReader.Close()
             textReader.Dispose()
             If Comprobante.Complemento IsNot Nothing Then
@@ -643,16 +643,16 @@ Partial Public Class CFDI40
     Public Function dtCatalogosSAT(ByVal Catalogo As String, ByVal Descripcion As String) As DataTable
         System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12
         Dim wsCatalogos As New wsCatalogosCFDI33.wsCatalogos
-        Dim dtCatalogo As DataSet = wsCatalogos.BuscaenCatalogo(Catalogo, Descripcion)
+        Dim dsCatalogo As DataSet = wsCatalogos.BuscaenCatalogo(Catalogo, Descripcion)
         ' Throws when the returned DataSet has no tables.
-        Return dtCatalogo.Tables(0)
+        Return dsCatalogo.Tables(0)
     End Function
     Public Function rsCatalogosSAT(ByVal Catalogo As String, ByVal Descripcion As String) As ADOR.Recordset
         System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12
         Dim convierteRs As New productossat
         Dim wsCatalogos As New wsCatalogosCFDI33.wsCatalogos
-        Dim dtCatalogo As DataSet = wsCatalogos.BuscaenCatalogo(Catalogo, Descripcion)
-        Return convierteRs.ConvertToRecordset(dtCatalogo.Tables(0))
+        Dim dsCatalogo As DataSet = wsCatalogos.BuscaenCatalogo(Catalogo, Descripcion)
+        Return convierteRs.ConvertToRecordset(dsCatalogo.Tables(0))
     End Function
     ''' <summary>
     ''' UrlWebService is not applied here, so the proxy's built-in address is always used.

@@ -365,11 +365,11 @@ Partial Public Class CFDI40
         For y As Integer = 0 To Me.Comprobante.Impuestos.Traslados.Length - 1
             If Me.Comprobante.Impuestos.Traslados(y).TipoFactor <> c_TipoFactor.Exento Then
                 Me.Comprobante.Impuestos.TotalImpuestosTrasladadosSpecified = True
-                GoTo siigueentonces
+                GoTo sigueEntonces
             End If
         Next
         Me.Comprobante.Impuestos.TotalImpuestosTrasladadosSpecified = False
-siigueentonces:
+sigueEntonces:
 
     End Sub
 

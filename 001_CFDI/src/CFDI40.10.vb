@@ -237,9 +237,7 @@ Partial Public Class CFDI40
         ns.Add("notariospublicos", "http://www.sat.gob.mx/notariospublicos")
         writer.Formatting = Formatting.None
         oSerializer.Serialize(writer, Me.notariospublicos, ns)
-        Dim cadenaxml As String
-        cadenaxml = sw.ToString
-        Return cadenaxml
+        Return sw.ToString
     End Function
 
     Public Sub creaNotario(ByVal CURP As String, ByVal Notaria As Integer, ByVal Entidad As String,
@@ -343,7 +341,6 @@ Partial Public Class CFDI40
             ' CoproSocConyugalE always reflects the most recent call.
             Me.notariospublicos.DatosEnajenante.CoproSocConyugalE = NotariosPublicosDatosEnajenanteCoproSocConyugalE.No
 
-            Me.notariospublicos.DatosEnajenante.Item = New NotariosPublicosDatosEnajenanteDatosUnEnajenante
             Dim Enajenante As New NotariosPublicosDatosEnajenanteDatosUnEnajenante
 
             Enajenante.Nombre = nombre
@@ -390,7 +387,6 @@ Partial Public Class CFDI40
         Else
             Me.notariospublicos.DatosAdquiriente.CoproSocConyugalE = NotariosPublicosDatosAdquirienteCoproSocConyugalE.No
 
-            Me.notariospublicos.DatosAdquiriente.Item = New NotariosPublicosDatosAdquirienteDatosUnAdquiriente
             Dim Adquiriente As New NotariosPublicosDatosAdquirienteDatosUnAdquiriente
 
             Adquiriente.Nombre = nombre
@@ -416,9 +412,7 @@ Partial Public Class CFDI40
         ns.Add("ine", "http://www.sat.gob.mx/ine")
         writer.Formatting = Formatting.None
         oSerializer.Serialize(writer, Me.ine, ns)
-        Dim cadenaxml As String
-        cadenaxml = sw.ToString
-        Return cadenaxml
+        Return sw.ToString
     End Function
 
     Public Sub creaINE(ByVal idContabilidad As Integer, ByVal TipoComite As Integer, ByVal TipoProceso As String, _

@@ -94,7 +94,6 @@ Partial Public Class CFDI40
         If ComercioExt Is Nothing Then Return ""
 
         Dim serializer As XmlSerializer
-        Dim cXml As String
 
         serializer = New XmlSerializer(GetType(ComercioExterior))
 
@@ -107,9 +106,7 @@ Partial Public Class CFDI40
         ' No indentation or line breaks, so the result is one compact line.
         writer.Formatting = Formatting.None
         serializer.Serialize(writer, ComercioExt, ns)
-        cXml = sw.ToString()
-
-        Return cXml
+        Return sw.ToString()
 
     End Function
 

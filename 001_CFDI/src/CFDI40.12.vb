@@ -100,7 +100,6 @@ Partial Public Class CFDI40
         ' is still Nothing creates a one-element array, and index 0 always ends up holding the
         ' Domicilios(0) built above.
         ReDim Preserve ComercioExt.Destinatario(NumDestinatarios).Domicilio(0)
-        ComercioExt.Destinatario(NumDestinatarios).Domicilio(0) = New ComercioExteriorDestinatarioDomicilio 'Inicializa el Domicilio
         ComercioExt.Destinatario(NumDestinatarios).Domicilio(0) = Domicilios(0) 'Agrega el Domicilio
 
     End Sub

@@ -468,7 +468,6 @@ Partial Public Class CFDI40
                         ' A ComplementoConcepto whose Any array is Nothing throws here and is
                         ' reported through the inner Catch.
                         For i As Integer = 0 To conceptos(j).ComplementoConcepto.Any.Count - 1
-                            Dim x As String = conceptos(j).ComplementoConcepto.Any(i).ToString
                             nodo = conceptos(j).ComplementoConcepto.Any(i)
                             If nodo.Name.ToLower = "iedu:insteducativas" Then
                                 ' The check is a substring match on "iedu", so any schema location

@@ -188,13 +188,11 @@ Partial Public Class CFDI40
                 Dim fechaVenc As New Date
                 Dim saldo As Double
                 Dim observFactura As String
-                Dim daysToAdd As Long
                 ' Vencimiento is the invoice date itself and Saldo the full Total, because no days
                 ' are added.
                 fechaVenc = Me.Comprobante.Fecha
                 saldo = Convert.ToDouble(Me.Comprobante.Total)
                 observFactura = ""
-                daysToAdd = 0
 
                 Me.formato.AddVariable("totalConLetra", PonLetra(Convert.ToDouble(Me.Comprobante.Total), monedaEtiqueta, True, moneda))
                 ' cadenaOriginal rewrites the chain file and StringCadenaOriginal, and
@@ -240,8 +238,7 @@ Partial Public Class CFDI40
                 Return "Ok."
 
             Catch ex As Exception
-                Dim st As New StackTrace(True)
-                st = New StackTrace(ex, True)
+                Dim st As New StackTrace(ex, True)
                 ' Frame 0 of the exception trace is where it was thrown. The line reads 0 when no
                 ' debug symbols are present.
                 Return "Line: " & st.GetFrame(0).GetFileLineNumber().ToString & " " & ex.ToString
@@ -299,11 +296,9 @@ Partial Public Class CFDI40
                 Dim fechaVenc As New Date
                 Dim saldo As Double
                 Dim observFactura As String
-                Dim daysToAdd As Long
                 fechaVenc = Me.Comprobante.Fecha
                 saldo = Convert.ToDouble(Me.Comprobante.Total)
                 observFactura = ""
-                daysToAdd = 0
 
                 Me.formato.AddVariable("totalConLetra", PonLetra(Convert.ToDouble(Me.Comprobante.Total), monedaEtiqueta, True, moneda))
                 Me.formato.AddVariable("CadenaOriginal", Me.cadenaOriginal())
@@ -526,9 +521,6 @@ Partial Public Class CFDI40
             If signature.IndexOf("Error") >= 0 Then
                 Return signature
             Else
-                Dim xResp As String
-                xResp = "Ok."
-
                 ' Stamping runs only when Comando is blank or "TELLARA". Any other value skips the
                 ' web service and goes straight to compiling archivoZaldaTra. Comando is set to
                 ' "TELLARA" further down, so later calls on this instance stamp again.
@@ -585,9 +577,7 @@ Partial Public Class CFDI40
                         restauraComprobante(xmlMain)
 
                         Me.Comando = "TELLARA"
-                        Dim sCodigoCaB As String
-                        sCodigoCaB = File.ReadAllText(String.Format("{0}{1}", Me.MainDirectory, Me.archivoZaldaTra))
-                        Return CompilaCodigo(sCodigoCaB)
+                        Return CompilaCodigo(File.ReadAllText(String.Format("{0}{1}", Me.MainDirectory, Me.archivoZaldaTra)))
                     Else
                         ' With sinPDF set, the stamped XML is loaded only in memory and no file is
                         ' written here.
@@ -595,9 +585,7 @@ Partial Public Class CFDI40
                         Return "Ok."
                     End If
                 Else
-                    Dim sCodigoCaB As String
-                    sCodigoCaB = File.ReadAllText(String.Format("{0}{1}", Me.MainDirectory, Me.archivoZaldaTra))
-                    Return CompilaCodigo(sCodigoCaB)
+                    Return CompilaCodigo(File.ReadAllText(String.Format("{0}{1}", Me.MainDirectory, Me.archivoZaldaTra)))
                 End If
             End If
 
@@ -678,9 +666,9 @@ Partial Public Class CFDI40
             node = Complemento.Any(i)
 
             ' A node other than the stamp leaves a stamp chain found before it in place.
-            If node.LocalName.ToString <> "TimbreFiscalDigital" Then
+            If node.LocalName <> "TimbreFiscalDigital" Then
                 If resp.Length = 0 Then resp = "Factura sin timbre fiscal"
-            ElseIf node.LocalName.ToString = "TimbreFiscalDigital" Then
+            ElseIf node.LocalName = "TimbreFiscalDigital" Then
                 ' Attribute names are matched case-insensitively, and unknown attributes are
                 ' ignored.
                 For j = 0 To node.Attributes.Count - 1 Step 1

@@ -431,7 +431,6 @@ Partial Public Class CFDI40
 
         Dim cont = 0
         Dim li_Info As ComprobanteConceptoParteInformacionAduanera()
-        Dim objXML As New XmlDocument()
 
         If Concepto.Parte Is Nothing Then
             cont = 0
@@ -546,7 +545,7 @@ Partial Public Class CFDI40
 
         Dim SumaImporte As Decimal = 0
         For x As Integer = 0 To impLocal.TrasladosLocales.Length - 1
-            SumaImporte = SumaImporte + CDec(impLocal.TrasladosLocales(x).Importe)
+            SumaImporte = SumaImporte + impLocal.TrasladosLocales(x).Importe
         Next
 
         impLocal.TotaldeTraslados = Round(SumaImporte, 2)
@@ -579,7 +578,7 @@ Partial Public Class CFDI40
 
         Dim SumaImporte As Decimal = 0
         For x As Integer = 0 To impLocal.RetencionesLocales.Length - 1
-            SumaImporte = SumaImporte + CDec(impLocal.RetencionesLocales(x).Importe)
+            SumaImporte = SumaImporte + impLocal.RetencionesLocales(x).Importe
         Next
 
         impLocal.TotaldeRetenciones = Round(SumaImporte, 2)

@@ -160,8 +160,6 @@ Partial Public Class CFDI40
 
     End Sub
     Public Sub deliveryNoteDetallistaXML(ByVal Referencia As String, ByVal Specified As Boolean, ByVal Fecha As Date)
-        Dim Numero As Integer = 0
-
         ' Replaces any earlier delivery note, so repeated calls keep only the last reference.
         Detallistas.DeliveryNote = New detallistaDeliveryNote
 
@@ -286,7 +284,6 @@ Partial Public Class CFDI40
         End Select
 
         ReDim Preserve Detallistas.currency(Numero).currencyFunction(0)
-        Detallistas.currency(Numero).currencyFunction(0) = New detallistaCurrencyCurrencyFunction
 
         Select Case Funcion
             Case 0
@@ -314,7 +311,6 @@ Partial Public Class CFDI40
         ' Replaces the whole payment-terms block on every call, discarding earlier terms.
         Detallistas.paymentTerms = New detallistaPaymentTerms
 
-        Detallistas.paymentTerms.paymentTermsEvent = New detallistaPaymentTermsPaymentTermsEvent
         Select Case TermsEvent
             Case 0
                 Detallistas.paymentTerms.paymentTermsEvent = detallistaPaymentTermsPaymentTermsEvent.DATE_OF_INVOICE
@@ -322,7 +318,6 @@ Partial Public Class CFDI40
                 Detallistas.paymentTerms.paymentTermsEvent = detallistaPaymentTermsPaymentTermsEvent.EFFECTIVE_DATE
         End Select
 
-        Detallistas.paymentTerms.PaymentTermsRelationTime = New detallistaPaymentTermsPaymentTermsRelationTime
         Detallistas.paymentTerms.PaymentTermsRelationTimeSpecified = RelationTimeSpecified
         ' The relation time is always REFERENCE_AFTER. The caller controls only whether it is
         ' emitted.
@@ -358,7 +353,6 @@ Partial Public Class CFDI40
 
     End Sub
     Public Sub shipmentDetailDetallistaXML()
-        Dim shipment As New detallistaShipmentDetail
         ' Replaces any earlier shipment detail with an empty one.
         Detallistas.shipmentDetail = New detallistaShipmentDetail
 

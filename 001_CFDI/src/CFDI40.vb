@@ -432,7 +432,7 @@ Partial Public Class CFDI40
             If descuentoR > 0 Then
                 ' Outside payroll, Descuento is a percentage of price times quantity, without the
                 ' IEPS per litre. For example, 100 × 2 at 10 gives 20.
-                descuentoR = (CDec(valorUnitario) * Cantidad) * (Descuento / 100)
+                descuentoR = (valorUnitario * Cantidad) * (Descuento / 100)
                 Me.Comprobante.Conceptos(noConcepto).DescuentoSpecified = True
                 Me.Comprobante.Conceptos(noConcepto).Descuento = FormatNumber(Me.Round(descuentoR, Me.Presicion), Me.Presicion)
                 Me.Comprobante.SubTotal += Me.Comprobante.Conceptos(noConcepto).Importe

@@ -76,9 +76,7 @@ Partial Public Class CFDI40
         Dim icp As New System.CodeDom.Compiler.CompilerParameters
         Dim Source(1) As String
         Dim ce As System.CodeDom.Compiler.CompilerError
-        Dim cp As System.Reflection.Assembly
         Dim _object As Object = Nothing
-        Dim _result As Object = Nothing
         Dim s As String = ""
         Source(0) = Codigo
         '//We can pass an codearray to compileassemblyfromsource
@@ -104,10 +102,9 @@ Partial Public Class CFDI40
             Return s
         Else
             Try
-                cp = result.CompiledAssembly
                 ' CreateInstance gives Nothing when no type has exactly this name, and the next
                 ' line then fails into the Catch below.
-                _object = cp.CreateInstance("ZaldaTra")
+                _object = result.CompiledAssembly.CreateInstance("ZaldaTra")
                 ' MainCfdi is set before Main so the script works on this instance's Comprobante
                 ' and settings.
                 _object.MainCfdi = Me
@@ -133,8 +130,7 @@ Partial Public Class CFDI40
         End If
         ' 300000 ms is five minutes.
         wsTimbrado.Timeout = 300000
-        Dim sRegreso As String = wsTimbrado.cancelaFactura(cfdiXML, Motivo, FolioSustitucion)
-        Return sRegreso
+        Return wsTimbrado.cancelaFactura(cfdiXML, Motivo, FolioSustitucion)
     End Function
     Public Function ConsultaEstadoCancelacion(ByVal cfdiXML As String, ByVal Id As String) As String
         System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12
@@ -143,8 +139,7 @@ Partial Public Class CFDI40
             wsTimbrado.Url = UrlWebService
         End If
         wsTimbrado.Timeout = 300000
-        Dim sRegreso As Object = wsTimbrado.ConsultaEstadoCancelacion(cfdiXML, Id)
-        Return CType(sRegreso, String)
+        Return CType(wsTimbrado.ConsultaEstadoCancelacion(cfdiXML, Id), String)
     End Function
     Public Function ConsultaEstadoComprobante(ByVal cfdiXML As String) As Object
         System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12
@@ -153,8 +148,7 @@ Partial Public Class CFDI40
             wsTimbrado.Url = UrlWebService
         End If
         wsTimbrado.Timeout = 300000
-        Dim sRegreso As Object = wsTimbrado.ConsultaEstadoComprobante(cfdiXML)
-        Return sRegreso
+        Return wsTimbrado.ConsultaEstadoComprobante(cfdiXML)
     End Function
     Public Function ValidaDatosF(ByVal RFCZaldaTra As String, ByVal RFC As String, ByVal Nombre As String, ByVal CodigoPostal As String) As String
         'Esta funcion ejecuta un webservice para validar que exista
@@ -207,7 +201,6 @@ Partial Public Class CFDI40
         Dim MilesLetra As String = ""
         Dim Miles As Long
         Dim Millones As Long
-        Dim EntRedonda As Double
         Dim CC As String = ""
         Dim DC As String = ""
         Dim NumDec As Double
@@ -215,7 +208,6 @@ Partial Public Class CFDI40
         ' Rounding to cents first, away from zero, keeps the cents below 100: 2.995 becomes 3.00
         ' and is written as TRES with 00/100.
         Numero = CDbl(Round(CType(Numero, Decimal), 2))
-        EntRedonda = Numero
         NumDec = Numero - Int(Numero)
         Numero = Int(Numero)
 
@@ -675,7 +667,7 @@ Partial Public Class CFDI40
             Dim resp As String = llavePublica.leerCertificado(Certificado)
             If resp = "Ok." Then
                 Comprobante.Certificado = llavePublica.CertificadoBase64
-                Comprobante.NoCertificado = CStr(llavePublica.serialNumberAsAscii())
+                Comprobante.NoCertificado = llavePublica.serialNumberAsAscii()
             Else
                 Return resp
             End If

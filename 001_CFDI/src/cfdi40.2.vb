@@ -78,7 +78,6 @@ Partial Public Class CFDI40
         ' ReDim Preserve grows the array by one and keeps the earlier entries, so each call
         ' appends a new tax at index i, which is the previous count.
         ReDim Preserve concepto.Impuestos.Traslados(i)
-        concepto.Impuestos.Traslados(i) = New ComprobanteConceptoImpuestosTraslado
         concepto.Impuestos.Traslados(i) = neoBase
     End Sub
 
@@ -148,7 +147,6 @@ Partial Public Class CFDI40
         End If
 
         ReDim Preserve concepto.Impuestos.Traslados(i)
-        concepto.Impuestos.Traslados(i) = New ComprobanteConceptoImpuestosTraslado
         concepto.Impuestos.Traslados(i) = neoBase
     End Sub
 
@@ -190,7 +188,6 @@ Partial Public Class CFDI40
         End If
 
         ReDim Preserve concepto.Impuestos.Traslados(i)
-        concepto.Impuestos.Traslados(i) = New ComprobanteConceptoImpuestosTraslado
         concepto.Impuestos.Traslados(i) = neoIVA
     End Sub
 
@@ -243,7 +240,6 @@ Partial Public Class CFDI40
         End If
 
         ReDim Preserve concepto.Impuestos.Retenciones(i)
-        concepto.Impuestos.Retenciones(i) = New ComprobanteConceptoImpuestosRetencion
         concepto.Impuestos.Retenciones(i) = neoBase
     End Sub
 

@@ -12,11 +12,11 @@ Partial Public Class CFDI40
     ''' Appends one transferred-tax entry to the related document on each call. Calling it twice
     ''' with the same tax adds a second entry rather than replacing the first.
     ''' </summary>
-    Public Sub PagosImpuestosTraDR(Concepto As Pagos10.PagosPagoDoctoRelacionado, BaseDR As Decimal, ImpuestoDR As String, TipoFactorDR As String, TasaOCuotaDR As String, ImporteDRSpecified As Boolean, ImporteDR As Decimal)
+    Public Sub PagosImpuestosTraDR(Concepto As Pagos20.PagosPagoDoctoRelacionado, BaseDR As Decimal, ImpuestoDR As String, TipoFactorDR As String, TasaOCuotaDR As String, ImporteDRSpecified As Boolean, ImporteDR As Decimal)
         Dim indT As Integer = 0
 
         ' Creates the container the first time, so the caller does not have to.
-        If Concepto.ImpuestosDR Is Nothing Then Concepto.ImpuestosDR = New Pagos10.PagosPagoDoctoRelacionadoImpuestosDR
+        If Concepto.ImpuestosDR Is Nothing Then Concepto.ImpuestosDR = New Pagos20.PagosPagoDoctoRelacionadoImpuestosDR
         If Concepto.ImpuestosDR.TrasladosDR Is Nothing Then
             indT = 0
         Else
@@ -25,18 +25,18 @@ Partial Public Class CFDI40
             indT = Concepto.ImpuestosDR.TrasladosDR.Length
         End If
         ReDim Preserve Concepto.ImpuestosDR.TrasladosDR(indT)
-        Concepto.ImpuestosDR.TrasladosDR(indT) = New Pagos10.PagosPagoDoctoRelacionadoImpuestosDRTrasladoDR
+        Concepto.ImpuestosDR.TrasladosDR(indT) = New Pagos20.PagosPagoDoctoRelacionadoImpuestosDRTrasladoDR
 
         Concepto.ImpuestosDR.TrasladosDR(indT).BaseDR = FormatNumber(BaseDR, DecSoporteMoneda)
         ' ImpuestoDR must not be Nothing, or ToUpper throws. Text other than ISR, IVA or IEPS
         ' leaves the tax at the enum's default value.
         Select Case ImpuestoDR.ToUpper
             Case "ISR"
-                Concepto.ImpuestosDR.TrasladosDR(indT).ImpuestoDR = Pagos10.c_Impuesto.Item001
+                Concepto.ImpuestosDR.TrasladosDR(indT).ImpuestoDR = Pagos20.c_Impuesto.Item001
             Case "IVA"
-                Concepto.ImpuestosDR.TrasladosDR(indT).ImpuestoDR = Pagos10.c_Impuesto.Item002
+                Concepto.ImpuestosDR.TrasladosDR(indT).ImpuestoDR = Pagos20.c_Impuesto.Item002
             Case "IEPS"
-                Concepto.ImpuestosDR.TrasladosDR(indT).ImpuestoDR = Pagos10.c_Impuesto.Item003
+                Concepto.ImpuestosDR.TrasladosDR(indT).ImpuestoDR = Pagos20.c_Impuesto.Item003
         End Select
 
 
@@ -44,11 +44,11 @@ Partial Public Class CFDI40
         ' ignores case.
         Select Case TipoFactorDR.ToUpper
             Case "TASA"
-                Concepto.ImpuestosDR.TrasladosDR(indT).TipoFactorDR = Pagos10.c_TipoFactor.Tasa
+                Concepto.ImpuestosDR.TrasladosDR(indT).TipoFactorDR = Pagos20.c_TipoFactor.Tasa
             Case "CUOTA"
-                Concepto.ImpuestosDR.TrasladosDR(indT).TipoFactorDR = Pagos10.c_TipoFactor.Cuota
+                Concepto.ImpuestosDR.TrasladosDR(indT).TipoFactorDR = Pagos20.c_TipoFactor.Cuota
             Case "EXENTO"
-                Concepto.ImpuestosDR.TrasladosDR(indT).TipoFactorDR = Pagos10.c_TipoFactor.Exento
+                Concepto.ImpuestosDR.TrasladosDR(indT).TipoFactorDR = Pagos20.c_TipoFactor.Exento
         End Select
 
         ' An empty rate is left out of the XML through the Specified flag instead of being written
@@ -75,27 +75,27 @@ Partial Public Class CFDI40
     ''' Appends one withholding to the payment. It carries only the tax and its amount, with no base
     ''' or factor.
     ''' </summary>
-    Public Sub PagosImpuestosPRet(Concepto As Pagos10.PagosPago, ImpuestoP As String, ImporteP As Decimal)
+    Public Sub PagosImpuestosPRet(Concepto As Pagos20.PagosPago, ImpuestoP As String, ImporteP As Decimal)
         Dim indR As Integer = 0
 
-        If Concepto.ImpuestosP Is Nothing Then Concepto.ImpuestosP = New Pagos10.PagosPagoImpuestosP
+        If Concepto.ImpuestosP Is Nothing Then Concepto.ImpuestosP = New Pagos20.PagosPagoImpuestosP
         If Concepto.ImpuestosP.RetencionesP Is Nothing Then
             indR = 0
         Else
             indR = Concepto.ImpuestosP.RetencionesP.Length
         End If
         ReDim Preserve Concepto.ImpuestosP.RetencionesP(indR)
-        Concepto.ImpuestosP.RetencionesP(indR) = New Pagos10.PagosPagoImpuestosPRetencionP
+        Concepto.ImpuestosP.RetencionesP(indR) = New Pagos20.PagosPagoImpuestosPRetencionP
 
         ' An unrecognized tax name leaves ImpuestoP at its default value. ImpuestoP must not be
         ' Nothing.
         Select Case ImpuestoP.ToUpper
             Case "ISR"
-                Concepto.ImpuestosP.RetencionesP(indR).ImpuestoP = Pagos10.c_Impuesto.Item001
+                Concepto.ImpuestosP.RetencionesP(indR).ImpuestoP = Pagos20.c_Impuesto.Item001
             Case "IVA"
-                Concepto.ImpuestosP.RetencionesP(indR).ImpuestoP = Pagos10.c_Impuesto.Item002
+                Concepto.ImpuestosP.RetencionesP(indR).ImpuestoP = Pagos20.c_Impuesto.Item002
             Case "IEPS"
-                Concepto.ImpuestosP.RetencionesP(indR).ImpuestoP = Pagos10.c_Impuesto.Item003
+                Concepto.ImpuestosP.RetencionesP(indR).ImpuestoP = Pagos20.c_Impuesto.Item003
         End Select
 
 
@@ -106,36 +106,36 @@ Partial Public Class CFDI40
     ''' Appends one transferred tax at payment level, the same way PagosImpuestosTraDR does at
     ''' document level.
     ''' </summary>
-    Public Sub PagosImpuestosPTra(Concepto As Pagos10.PagosPago, BaseP As Decimal, ImpuestoP As String, TipoFactorP As String, TasaOCuotaP As String, ImportePSpecified As Boolean, ImporteP As Decimal)
+    Public Sub PagosImpuestosPTra(Concepto As Pagos20.PagosPago, BaseP As Decimal, ImpuestoP As String, TipoFactorP As String, TasaOCuotaP As String, ImportePSpecified As Boolean, ImporteP As Decimal)
         Dim indT As Integer = 0
 
-        If Concepto.ImpuestosP Is Nothing Then Concepto.ImpuestosP = New Pagos10.PagosPagoImpuestosP
+        If Concepto.ImpuestosP Is Nothing Then Concepto.ImpuestosP = New Pagos20.PagosPagoImpuestosP
         If Concepto.ImpuestosP.TrasladosP Is Nothing Then
             indT = 0
         Else
             indT = Concepto.ImpuestosP.TrasladosP.Length
         End If
         ReDim Preserve Concepto.ImpuestosP.TrasladosP(indT)
-        Concepto.ImpuestosP.TrasladosP(indT) = New Pagos10.PagosPagoImpuestosPTrasladoP
+        Concepto.ImpuestosP.TrasladosP(indT) = New Pagos20.PagosPagoImpuestosPTrasladoP
 
         Concepto.ImpuestosP.TrasladosP(indT).BaseP = FormatNumber(BaseP, DecSoporteMoneda)
         Select Case ImpuestoP.ToUpper
             Case "ISR"
-                Concepto.ImpuestosP.TrasladosP(indT).ImpuestoP = Pagos10.c_Impuesto.Item001
+                Concepto.ImpuestosP.TrasladosP(indT).ImpuestoP = Pagos20.c_Impuesto.Item001
             Case "IVA"
-                Concepto.ImpuestosP.TrasladosP(indT).ImpuestoP = Pagos10.c_Impuesto.Item002
+                Concepto.ImpuestosP.TrasladosP(indT).ImpuestoP = Pagos20.c_Impuesto.Item002
             Case "IEPS"
-                Concepto.ImpuestosP.TrasladosP(indT).ImpuestoP = Pagos10.c_Impuesto.Item003
+                Concepto.ImpuestosP.TrasladosP(indT).ImpuestoP = Pagos20.c_Impuesto.Item003
         End Select
 
 
         Select Case TipoFactorP.ToUpper
             Case "TASA"
-                Concepto.ImpuestosP.TrasladosP(indT).TipoFactorP = Pagos10.c_TipoFactor.Tasa
+                Concepto.ImpuestosP.TrasladosP(indT).TipoFactorP = Pagos20.c_TipoFactor.Tasa
             Case "CUOTA"
-                Concepto.ImpuestosP.TrasladosP(indT).TipoFactorP = Pagos10.c_TipoFactor.Cuota
+                Concepto.ImpuestosP.TrasladosP(indT).TipoFactorP = Pagos20.c_TipoFactor.Cuota
             Case "EXENTO"
-                Concepto.ImpuestosP.TrasladosP(indT).TipoFactorP = Pagos10.c_TipoFactor.Exento
+                Concepto.ImpuestosP.TrasladosP(indT).TipoFactorP = Pagos20.c_TipoFactor.Exento
         End Select
 
         If Not String.IsNullOrEmpty(TasaOCuotaP) Then
@@ -165,7 +165,7 @@ Partial Public Class CFDI40
                             TotalTrasladosBaseIVAExento As Decimal, MontoTotalPagos As Decimal)
 
         ' Totales is created once and reused, so a second call overwrites the earlier values.
-        If pagos.Totales Is Nothing Then pagos.Totales = New Pagos10.PagosTotales
+        If pagos.Totales Is Nothing Then pagos.Totales = New Pagos20.PagosTotales
 
         If TotalRetencionesIVA >= 0 Then
             pagos.Totales.TotalRetencionesIVASpecified = True
@@ -250,7 +250,7 @@ Partial Public Class CFDI40
     Public Function CartaPorteXML() As String
         If Me.CartaPorte Is Nothing Then Return ""
 
-        Dim CP As New XmlSerializer(GetType(CartaPorte20.CartaPorte))
+        Dim CP As New XmlSerializer(GetType(CartaPorte30.CartaPorte))
         Dim mem As New StringWriter()
         Dim escritor As New XmlTextWriter(mem)
         Dim name As XmlSerializerNamespaces = New XmlSerializerNamespaces()
@@ -272,13 +272,13 @@ Partial Public Class CFDI40
     ''' their earlier values.
     ''' </summary>
     Public Sub CreaCartaPorte(IdCCP As String, TranspInternac As String, RegimenAduanero As String, EntradaSalidaMerc As String, ViaEntradaSalida As String, PaisOrigenDestino As String, RegistroISTMO As String, UbicacionPoloOrigen As String, UbicacionPoloDestino As String)
-        If Me.CartaPorte Is Nothing Then Me.CartaPorte = New CartaPorte20.CartaPorte()
+        If Me.CartaPorte Is Nothing Then Me.CartaPorte = New CartaPorte30.CartaPorte()
 
         Me.CartaPorte.IdCCP = Ad(IdCCP)
         ' TranspInternac must not be Nothing. The comparison is against plain "si", so an accented
         ' "Sí" matches neither branch and the value stays at its default.
         If TranspInternac.ToLower = "si" Then
-            Me.CartaPorte.TranspInternac = CartaPorte20.CartaPorteTranspInternac.Sí
+            Me.CartaPorte.TranspInternac = CartaPorte30.CartaPorteTranspInternac.Sí
             If String.IsNullOrEmpty(RegimenAduanero) Then
                 Me.CartaPorte.RegimenAduaneroSpecified = False
             Else
@@ -287,8 +287,8 @@ Partial Public Class CFDI40
             End If
             If Not String.IsNullOrEmpty(EntradaSalidaMerc) Then
                 Me.CartaPorte.EntradaSalidaMercSpecified = True
-                If EntradaSalidaMerc.ToLower = "entrada" Then Me.CartaPorte.EntradaSalidaMerc = CartaPorte20.CartaPorteEntradaSalidaMerc.Entrada
-                If EntradaSalidaMerc.ToLower = "salida" Then Me.CartaPorte.EntradaSalidaMerc = CartaPorte20.CartaPorteEntradaSalidaMerc.Salida
+                If EntradaSalidaMerc.ToLower = "entrada" Then Me.CartaPorte.EntradaSalidaMerc = CartaPorte30.CartaPorteEntradaSalidaMerc.Entrada
+                If EntradaSalidaMerc.ToLower = "salida" Then Me.CartaPorte.EntradaSalidaMerc = CartaPorte30.CartaPorteEntradaSalidaMerc.Salida
             End If
             If Not String.IsNullOrEmpty(ViaEntradaSalida) Then
                 Me.CartaPorte.ViaEntradaSalidaSpecified = True
@@ -311,7 +311,7 @@ Partial Public Class CFDI40
         End If
         ' The customs regime and the entry and exit fields are dropped for domestic transport.
         If TranspInternac.ToLower = "no" Then
-            Me.CartaPorte.TranspInternac = CartaPorte20.CartaPorteTranspInternac.No
+            Me.CartaPorte.TranspInternac = CartaPorte30.CartaPorteTranspInternac.No
             Me.CartaPorte.RegimenAduaneroSpecified = False
             Me.CartaPorte.EntradaSalidaMercSpecified = False
             Me.CartaPorte.ViaEntradaSalidaSpecified = False
@@ -352,7 +352,7 @@ Partial Public Class CFDI40
     ''' Appends one location to the existing waybill and returns it, so the caller can fill in more
     ''' fields. CreaCartaPorte must run first, or Me.CartaPorte is Nothing and this throws.
     ''' </summary>
-    Public Function CartaPorteUbicaciones(TipoUbicacion As String, IdUbicacion As String, RFCRemitenteDestinatario As String, NombreRemitenteDestinatario As String, RegTrib As String, ResidenciaFiscal As String, NumEstacion As String, NombreEstacion As String, NavegacionTrafico As String, FechaHoraSalidaLlegada As Date, TipoEstacion As String, DistanciaRecorrida As Decimal) As CartaPorte20.CartaPorteUbicacion
+    Public Function CartaPorteUbicaciones(TipoUbicacion As String, IdUbicacion As String, RFCRemitenteDestinatario As String, NombreRemitenteDestinatario As String, RegTrib As String, ResidenciaFiscal As String, NumEstacion As String, NombreEstacion As String, NavegacionTrafico As String, FechaHoraSalidaLlegada As Date, TipoEstacion As String, DistanciaRecorrida As Decimal) As CartaPorte30.CartaPorteUbicacion
         Dim Ind As Integer
         If Me.CartaPorte.Ubicaciones Is Nothing Then
             Ind = 0
@@ -362,16 +362,16 @@ Partial Public Class CFDI40
 
         ReDim Preserve Me.CartaPorte.Ubicaciones(Ind)
 
-        Me.CartaPorte.Ubicaciones(Ind) = New CartaPorte20.CartaPorteUbicacion()
+        Me.CartaPorte.Ubicaciones(Ind) = New CartaPorte30.CartaPorteUbicacion()
         ' Any value other than ORIGEN or DESTINO is stored as Origen. TipoUbicacion must not be
         ' Nothing.
         Select Case TipoUbicacion.ToUpper
             Case "ORIGEN"
-                Me.CartaPorte.Ubicaciones(Ind).TipoUbicacion = CartaPorte20.CartaPorteUbicacionTipoUbicacion.Origen
+                Me.CartaPorte.Ubicaciones(Ind).TipoUbicacion = CartaPorte30.CartaPorteUbicacionTipoUbicacion.Origen
             Case "DESTINO"
-                Me.CartaPorte.Ubicaciones(Ind).TipoUbicacion = CartaPorte20.CartaPorteUbicacionTipoUbicacion.Destino
+                Me.CartaPorte.Ubicaciones(Ind).TipoUbicacion = CartaPorte30.CartaPorteUbicacionTipoUbicacion.Destino
             Case Else
-                Me.CartaPorte.Ubicaciones(Ind).TipoUbicacion = CartaPorte20.CartaPorteUbicacionTipoUbicacion.Origen
+                Me.CartaPorte.Ubicaciones(Ind).TipoUbicacion = CartaPorte30.CartaPorteUbicacionTipoUbicacion.Origen
         End Select
         If Not String.IsNullOrEmpty(IdUbicacion) Then Me.CartaPorte.Ubicaciones(Ind).IDUbicacion = IdUbicacion
         Me.CartaPorte.Ubicaciones(Ind).RFCRemitenteDestinatario = Ad(RFCRemitenteDestinatario)
@@ -393,8 +393,8 @@ Partial Public Class CFDI40
         ' Flags the value as present when the text is not empty.
         If Not String.IsNullOrEmpty(NavegacionTrafico) Then
             Me.CartaPorte.Ubicaciones(Ind).NavegacionTraficoSpecified = True
-            If NavegacionTrafico.ToLower = "altura" Then Me.CartaPorte.Ubicaciones(Ind).NavegacionTrafico = CartaPorte20.CartaPorteUbicacionNavegacionTrafico.Altura
-            If NavegacionTrafico.ToLower = "cabotaje" Then Me.CartaPorte.Ubicaciones(Ind).NavegacionTrafico = CartaPorte20.CartaPorteUbicacionNavegacionTrafico.Cabotaje
+            If NavegacionTrafico.ToLower = "altura" Then Me.CartaPorte.Ubicaciones(Ind).NavegacionTrafico = CartaPorte30.CartaPorteUbicacionNavegacionTrafico.Altura
+            If NavegacionTrafico.ToLower = "cabotaje" Then Me.CartaPorte.Ubicaciones(Ind).NavegacionTrafico = CartaPorte30.CartaPorteUbicacionNavegacionTrafico.Cabotaje
         Else
             Me.CartaPorte.Ubicaciones(Ind).NavegacionTraficoSpecified = False
         End If
@@ -404,13 +404,13 @@ Partial Public Class CFDI40
             ' A code outside 01 to 03 is stored as Item01.
             Select Case TipoEstacion
                 Case "01"
-                    Me.CartaPorte.Ubicaciones(Ind).TipoEstacion = CartaPorte20.c_TipoEstacion.Item01
+                    Me.CartaPorte.Ubicaciones(Ind).TipoEstacion = CartaPorte30.c_TipoEstacion.Item01
                 Case "02"
-                    Me.CartaPorte.Ubicaciones(Ind).TipoEstacion = CartaPorte20.c_TipoEstacion.Item02
+                    Me.CartaPorte.Ubicaciones(Ind).TipoEstacion = CartaPorte30.c_TipoEstacion.Item02
                 Case "03"
-                    Me.CartaPorte.Ubicaciones(Ind).TipoEstacion = CartaPorte20.c_TipoEstacion.Item03
+                    Me.CartaPorte.Ubicaciones(Ind).TipoEstacion = CartaPorte30.c_TipoEstacion.Item03
                 Case Else
-                    Me.CartaPorte.Ubicaciones(Ind).TipoEstacion = CartaPorte20.c_TipoEstacion.Item01
+                    Me.CartaPorte.Ubicaciones(Ind).TipoEstacion = CartaPorte30.c_TipoEstacion.Item01
             End Select
         Else
             Me.CartaPorte.Ubicaciones(Ind).TipoEstacionSpecified = False

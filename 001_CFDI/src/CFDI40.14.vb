@@ -232,19 +232,19 @@ Partial Public Class CFDI40
         Select Case CvesTransporte
             Case 1
                 Concepto.CantidadTransporta(Len).CvesTransporteSpecified = True
-                Concepto.CantidadTransporta(Len).CvesTransporte = "01"
+                Concepto.CantidadTransporta(Len).CvesTransporte = c_CveTransporte.Item01
             Case 2
                 Concepto.CantidadTransporta(Len).CvesTransporteSpecified = True
-                Concepto.CantidadTransporta(Len).CvesTransporte = "02"
+                Concepto.CantidadTransporta(Len).CvesTransporte = c_CveTransporte.Item02
             Case 3
                 Concepto.CantidadTransporta(Len).CvesTransporteSpecified = True
-                Concepto.CantidadTransporta(Len).CvesTransporte = "03"
+                Concepto.CantidadTransporta(Len).CvesTransporte = c_CveTransporte.Item03
             Case 4
                 Concepto.CantidadTransporta(Len).CvesTransporteSpecified = True
-                Concepto.CantidadTransporta(Len).CvesTransporte = "04"
+                Concepto.CantidadTransporta(Len).CvesTransporte = c_CveTransporte.Item04
             Case 5
                 Concepto.CantidadTransporta(Len).CvesTransporteSpecified = True
-                Concepto.CantidadTransporta(Len).CvesTransporte = "05"
+                Concepto.CantidadTransporta(Len).CvesTransporte = c_CveTransporte.Item05
             Case Else
                 Concepto.CantidadTransporta(Len).CvesTransporteSpecified = False
         End Select

@@ -35,13 +35,4 @@ Partial Public Class CFDI40
             End If
         End Try
     End Function
-    ''' <summary>
-    ''' The stamping service's invoices of the RFC between the two dates, first table, as a
-    ''' recordset.
-    ''' </summary>
-    Public Function rsFacturasporFechaUUID(ByVal RFC As String, ByVal fInicial As String, ByVal fFinal As String) As ADOR.Recordset
-        Dim convierteRs As New productossat
-        Dim dsFacturas As DataSet = servicioTimbrado().FacturasporFechaUUID(RFC, fInicial, fFinal)
-        Return convierteRs.ConvertToRecordset(dsFacturas.Tables(0))
-    End Function
 End Class

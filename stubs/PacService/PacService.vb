@@ -47,11 +47,11 @@ Module PacService
         Loop
     End Sub
 
-    ' The project's own stylesheet: 001_CFDI/src/xslv4 in the nearest folder above this program that holds it.
+    ' The project's own stylesheet: CFDI/xslv4 in the nearest folder above this program that holds it.
     Function buscaXslt() As String
         Dim d As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
         Do While d IsNot Nothing
-            Dim f As String = Path.Combine(d.FullName, "001_CFDI", "src", "xslv4", "cadenaoriginal_4_0.xslt")
+            Dim f As String = Path.Combine(d.FullName, "CFDI", "xslv4", "cadenaoriginal_4_0.xslt")
             If File.Exists(f) Then Return f
             d = d.Parent
         Loop

@@ -1,4 +1,4 @@
-' Stamping at the PAC, cancelling and querying, and the after-stamp script (issue 7), against the PAC
+' Stamping at the PAC, cancelling and querying, and the after-stamp script, against the PAC
 ' stand-in that test.sh starts on 127.0.0.1:18080.
 Public Class PacTests
     Private Const Rfc As String = "EPR010101AB1"

@@ -2,7 +2,7 @@ Imports System.Diagnostics
 Imports System.Net.Sockets
 Imports System.Text
 
-' The invoice's PDF and printing, the amount in words, the SAT catalogs and mail (issue 8). The
+' The invoice's PDF and printing, the amount in words, the SAT catalogs and mail. The
 ' catalog stand-in (18081) runs as test.sh starts it.
 Public Class ReportesCatalogosCorreoTests
     Private Shared ReadOnly NsCfdi As XNamespace = "http://www.sat.gob.mx/cfd/4"

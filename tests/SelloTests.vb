@@ -1,7 +1,7 @@
 Imports System.Security.Cryptography
 Imports System.Security.Cryptography.X509Certificates
 
-' Certificate, private key, original chain and seal (issue 3). The certificates and key in data/ were
+' Certificate, private key, original chain and seal. The certificates and key in data/ were
 ' made for these tests with openssl: see data/README.
 Public Class SelloTests
     Private Shared ReadOnly Datos As String = Salida & "data/"
